@@ -136,7 +136,7 @@ Partial Class Users
 
     Protected Sub gdv_user_RowCommand(ByVal sender As Object, ByVal e As System.Web.UI.WebControls.GridViewCommandEventArgs) Handles gdv_user.RowCommand
 
-        Dim userid_loggedin As Integer = Session("id")
+        Dim userid_loggedin As Integer = Session("user_id")
         If e.CommandName = "Insert" Then
             gdv_user.EditIndex = -1
             Dim newpassword As String = (DirectCast(gdv_user.FooterRow.FindControl("txt_newpassword"), TextBox)).Text

@@ -1,0 +1,114 @@
+' Drives the running site over HTTP as a browser does: keeps the session cookie, follows
+' redirects, and posts a page back with its form fields (__VIEWSTATE, __EVENTVALIDATION,
+' __EVENTTARGET and __EVENTARGUMENT for link and grid commands). The site's address is the
+' setting CALENDAR_URL.
+Imports System.Net
+Imports System.Net.Http
+Imports System.Text.RegularExpressions
+
+Public Class Browser
+
+    Shared ReadOnly Site As New Uri(If(Environment.GetEnvironmentVariable("CALENDAR_URL"), "http://127.0.0.1:8080/"))
+    ReadOnly client As HttpClient
+
+    Public Property Url As Uri
+    Public Property Html As String = ""
+
+    Sub New()
+        client = New HttpClient(New HttpClientHandler With {.CookieContainer = New CookieContainer(), .AllowAutoRedirect = True})
+    End Sub
+
+    Public ReadOnly Property Path As String
+        Get
+            Return Url.AbsolutePath.TrimStart("/"c)
+        End Get
+    End Property
+
+    Public Function [Get](page As String) As Browser
+        Return Send(New HttpRequestMessage(HttpMethod.Get, New Uri(Site, page)))
+    End Function
+
+    ''' <summary>Signs in through Login.aspx.</summary>
+    Public Shared Function SignedIn(Optional user As String = "admin", Optional password As String = "admin") As Browser
+        Dim b As New Browser()
+        b.Get("Login.aspx").Submit("btnLogin", ("txtUserName", user), ("txtPassword", password))
+        Assert.Equal("Event.aspx", b.Path)
+        Return b
+    End Function
+
+    ''' <summary>Clicks a submit button (by name) with some fields changed.</summary>
+    Public Function Submit(button As String, ParamArray changes As (String, String)()) As Browser
+        Dim fields = FormFields()
+        If Regex.IsMatch(Html, "<input[^>]*type=""image""[^>]*name=""" & Regex.Escape(button) & """") Then
+            fields(button & ".x") = "1" : fields(button & ".y") = "1"
+        Else
+            fields(button) = InputValue(button)
+        End If
+        Return Post(fields, changes)
+    End Function
+
+    ''' <summary>Raises a postback as __doPostBack does (link buttons, grid commands).</summary>
+    Public Function PostBack(target As String, Optional argument As String = "", Optional changes As (String, String)() = Nothing) As Browser
+        Dim fields = FormFields()
+        fields("__EVENTTARGET") = target
+        fields("__EVENTARGUMENT") = argument
+        Return Post(fields, If(changes, {}))
+    End Function
+
+    Function Post(fields As Dictionary(Of String, String), changes As (String, String)()) As Browser
+        For Each c In changes
+            fields(c.Item1) = c.Item2
+        Next
+        Dim action = WebUtility.HtmlDecode(Regex.Match(Html, "<form[^>]*action=""([^""]*)""").Groups(1).Value)
+        Dim request As New HttpRequestMessage(HttpMethod.Post, New Uri(Url, action))
+        request.Content = New FormUrlEncodedContent(fields)
+        Return Send(request)
+    End Function
+
+    Function Send(request As HttpRequestMessage) As Browser
+        Dim response = client.Send(request)
+        Url = response.RequestMessage.RequestUri
+        Html = response.Content.ReadAsStringAsync().Result
+        Assert.True(response.IsSuccessStatusCode, Url.ToString() & " answered " & CInt(response.StatusCode) & ": " & Html)
+        Return Me
+    End Function
+
+    ''' <summary>The fields a browser would post, without any submit or image button.</summary>
+    Function FormFields() As Dictionary(Of String, String)
+        Dim fields As New Dictionary(Of String, String)
+        For Each m As Match In Regex.Matches(Html, "<input[^>]*>")
+            Dim type = Attribute(m.Value, "type"), name = Attribute(m.Value, "name")
+            If name Is Nothing OrElse type = "submit" OrElse type = "image" OrElse type = "file" Then Continue For
+            If (type = "checkbox" OrElse type = "radio") AndAlso Not m.Value.Contains("checked=") Then Continue For
+            fields(name) = If(Attribute(m.Value, "value"), If(type = "checkbox", "on", ""))
+        Next
+        For Each m As Match In Regex.Matches(Html, "<select[^>]*name=""([^""]*)""[^>]*>(.*?)</select>", RegexOptions.Singleline)
+            Dim options = Regex.Matches(m.Groups(2).Value, "<option[^>]*>")
+            Dim chosen = options.Cast(Of Match).FirstOrDefault(Function(o) o.Value.Contains("selected="))
+            If chosen Is Nothing AndAlso options.Count > 0 Then chosen = options(0)
+            If chosen IsNot Nothing Then fields(WebUtility.HtmlDecode(m.Groups(1).Value)) = Attribute(chosen.Value, "value")
+        Next
+        For Each m As Match In Regex.Matches(Html, "<textarea[^>]*name=""([^""]*)""[^>]*>(.*?)</textarea>", RegexOptions.Singleline)
+            fields(WebUtility.HtmlDecode(m.Groups(1).Value)) = WebUtility.HtmlDecode(m.Groups(2).Value.TrimStart(ControlChars.Cr, ControlChars.Lf))
+        Next
+        Return fields
+    End Function
+
+    Shared Function Attribute(tag As String, name As String) As String
+        Dim m = Regex.Match(tag, "\s" & name & "=""([^""]*)""")
+        Return If(m.Success, WebUtility.HtmlDecode(m.Groups(1).Value), Nothing)
+    End Function
+
+    ''' <summary>The value of the input whose name or id ends with the given name.</summary>
+    Public Function InputValue(name As String) As String
+        Dim m = Regex.Match(Html, "<input[^>]*name=""[^""]*" & Regex.Escape(name) & """[^>]*>")
+        Return If(m.Success, Attribute(m.Value, "value"), Nothing)
+    End Function
+
+    ''' <summary>The text of the element with this id, tags removed.</summary>
+    Public Function Text(id As String) As String
+        Dim m = Regex.Match(Html, "<(\w+)[^>]*id=""" & Regex.Escape(id) & """[^>]*>(.*?)</\1>", RegexOptions.Singleline)
+        Return If(m.Success, WebUtility.HtmlDecode(Regex.Replace(m.Groups(2).Value, "<[^>]*>", "")).Trim(), Nothing)
+    End Function
+
+End Class
