@@ -1,4 +1,5 @@
 <%@ Page Language="C#" AutoEventWireup="false" Inherits="CalendarAdmin.Users" %>
+<%@ Register Assembly="CalendarAdmin" Namespace="CalendarAdmin" TagPrefix="cal" %>
 <!DOCTYPE html>
 <html>
 <head id="Head1" runat="server">
@@ -18,7 +19,7 @@
         <h1>Users</h1>
         <asp:Label ID="lbl_alert_message" runat="server" CssClass="message" />
         <asp:Button ID="btnAddUser" runat="server" Text="Add User" />
-        <asp:GridView ID="gdv_user" runat="server" AutoGenerateColumns="false" ShowFooter="true" CssClass="grid">
+        <cal:FooterGridView ID="gdv_user" runat="server" AutoGenerateColumns="false" ShowFooter="true" CssClass="grid">
             <Columns>
                 <asp:TemplateField HeaderText="Id">
                     <ItemTemplate>
@@ -100,6 +101,7 @@
                         <asp:TextBox ID="txt_newemail" runat="server" />
                     </FooterTemplate>
                 </asp:TemplateField>
+                <asp:BoundField DataField="Createdby" HeaderText="Created By" ReadOnly="true" />
                 <asp:TemplateField>
                     <ItemTemplate>
                         <asp:LinkButton ID="lnkEdit" runat="server" CommandName="Edit" Text="Edit" />
@@ -114,7 +116,7 @@
                     </FooterTemplate>
                 </asp:TemplateField>
             </Columns>
-        </asp:GridView>
+        </cal:FooterGridView>
     </form>
 </body>
 </html>

@@ -6,6 +6,9 @@ Imports System.Net
 Imports System.Net.Http
 Imports System.Text.RegularExpressions
 
+' The tests share one database, so they run one at a time.
+<Assembly: CollectionBehavior(DisableTestParallelization:=True)>
+
 Public Class Browser
 
     Shared ReadOnly Site As New Uri(If(Environment.GetEnvironmentVariable("CALENDAR_URL"), "http://127.0.0.1:8080/"))
@@ -103,6 +106,28 @@ Public Class Browser
     Public Function InputValue(name As String) As String
         Dim m = Regex.Match(Html, "<input[^>]*name=""[^""]*" & Regex.Escape(name) & """[^>]*>")
         Return If(m.Success, Attribute(m.Value, "value"), Nothing)
+    End Function
+
+    ''' <summary>The full name of the form field whose id ends with the given id.</summary>
+    Public Function Field(id As String) As String
+        Dim m = Regex.Match(Html, "<(?:input|select|textarea)[^>]*name=""([^""]*)""[^>]*id=""[^""]*" & Regex.Escape(id) & "(?:_-?\d+)?""")
+        Assert.True(m.Success, "no field " & id)
+        Return WebUtility.HtmlDecode(m.Groups(1).Value)
+    End Function
+
+    ''' <summary>The table row that holds this text.</summary>
+    Public Function Row(text As String) As String
+        Return Regex.Matches(Html, "<tr[^>]*>.*?</tr>", RegexOptions.Singleline).Cast(Of Match).Select(Function(m) m.Value).FirstOrDefault(Function(r) r.Contains(text))
+    End Function
+
+    ''' <summary>The __doPostBack target and argument of the link whose id holds linkId, in the row
+    ''' that holds rowText.</summary>
+    Public Function ClickLink(rowText As String, linkId As String, Optional changes As (String, String)() = Nothing) As Browser
+        Dim r = Row(rowText)
+        Assert.True(r IsNot Nothing, "no row with " & rowText)
+        Dim m = Regex.Match(r, "<a[^>]*id=""[^""]*" & Regex.Escape(linkId) & "[^""]*""[^>]*__doPostBack\(&#39;([^&]*)&#39;,&#39;([^&]*)&#39;\)")
+        Assert.True(m.Success, "no link " & linkId & " in " & r)
+        Return PostBack(m.Groups(1).Value, m.Groups(2).Value, changes)
     End Function
 
     ''' <summary>The text of the element with this id, tags removed.</summary>
