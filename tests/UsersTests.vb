@@ -69,6 +69,7 @@ Public Class UsersTests
     <Theory>
     <InlineData("Users.aspx")>
     <InlineData("Event.aspx")>
+    <InlineData("Category.aspx")>
     Sub NavigationAndLogOut(page As String)
         Dim b = Browser.SignedIn().Get(page)
         Assert.Equal("Event.aspx", b.Submit("btnEvent").Path)
