@@ -527,12 +527,12 @@ Public Class EventEditorPage
                     If hdnSubSaveId.Value = "" Then
                         lblMessage.Text = "Event details saved... "
                         hdnSubSaveId.Value = ""
-                        Response.Redirect("Event.aspx")
+                        Response.Redirect("Event.aspx", False)
                     Else
                         If hdnSubSaveId.Value <> "" And hdnSubSave.Value = "N" Then
                             lblMessage.Text = "Event details saved... "
                             hdnSubSaveId.Value = ""
-                            Response.Redirect("Event.aspx")
+                            Response.Redirect("Event.aspx", False)
                         End If
                     End If
 
@@ -724,7 +724,7 @@ Public Class EventEditorPage
                     Check_Coming_Soon()
 
                     lblMessage.Text = "Event details updated... "
-                    Response.Redirect("Event.aspx")
+                    Response.Redirect("Event.aspx", False)
                 Catch ex As Exception
                     sqltran.Rollback()
                     lblMessage.Text = ex.Message

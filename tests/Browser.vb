@@ -27,6 +27,10 @@ Public Class Browser
         End Get
     End Property
 
+    Public Function GetBytes(page As String) As Byte()
+        Return client.GetByteArrayAsync(New Uri(Site, page)).Result
+    End Function
+
     Public Function [Get](page As String) As Browser
         Return Send(New HttpRequestMessage(HttpMethod.Get, New Uri(Site, page)))
     End Function
@@ -58,13 +62,31 @@ Public Class Browser
         Return Post(fields, If(changes, {}))
     End Function
 
-    Function Post(fields As Dictionary(Of String, String), changes As (String, String)()) As Browser
+    ''' <summary>Clicks a submit button with a file chosen in a file input.</summary>
+    Public Function SubmitFiles(button As String, files As (String, Byte())(), ParamArray changes As (String, String)()) As Browser
+        Dim fields = FormFields()
+        fields(button) = InputValue(button)
+        Return Post(fields, changes, files)
+    End Function
+
+    Function Post(fields As Dictionary(Of String, String), changes As (String, String)(), Optional files As (String, Byte())() = Nothing) As Browser
         For Each c In changes
             fields(c.Item1) = c.Item2
         Next
         Dim action = WebUtility.HtmlDecode(Regex.Match(Html, "<form[^>]*action=""([^""]*)""").Groups(1).Value)
         Dim request As New HttpRequestMessage(HttpMethod.Post, New Uri(Url, action))
-        request.Content = New FormUrlEncodedContent(fields)
+        If files Is Nothing Then
+            request.Content = New FormUrlEncodedContent(fields)
+        Else
+            Dim multipart As New MultipartFormDataContent()
+            For Each f In fields
+                multipart.Add(New StringContent(If(f.Value, "")), f.Key)
+            Next
+            For Each f In files
+                multipart.Add(New ByteArrayContent(f.Item2), f.Item1, "logo.png")
+            Next
+            request.Content = multipart
+        End If
         Return Send(request)
     End Function
 
@@ -79,7 +101,7 @@ Public Class Browser
     ''' <summary>The fields a browser would post, without any submit or image button.</summary>
     Function FormFields() As Dictionary(Of String, String)
         Dim fields As New Dictionary(Of String, String)
-        For Each m As Match In Regex.Matches(Html, "<input[^>]*>")
+        For Each m As Match In Regex.Matches(Html, Tag("input"))
             Dim type = Attribute(m.Value, "type"), name = Attribute(m.Value, "name")
             If name Is Nothing OrElse type = "submit" OrElse type = "image" OrElse type = "file" Then Continue For
             If (type = "checkbox" OrElse type = "radio") AndAlso Not m.Value.Contains("checked=") Then Continue For
@@ -104,8 +126,14 @@ Public Class Browser
 
     ''' <summary>The value of the input whose name or id ends with the given name.</summary>
     Public Function InputValue(name As String) As String
-        Dim m = Regex.Match(Html, "<input[^>]*name=""[^""]*" & Regex.Escape(name) & """[^>]*>")
-        Return If(m.Success, Attribute(m.Value, "value"), Nothing)
+        Dim m = Regex.Matches(Html, Tag("input")).Cast(Of Match).FirstOrDefault(Function(i) Regex.IsMatch(i.Value, "name=""[^""]*" & Regex.Escape(name) & """"))
+        If m Is Nothing Then Return Nothing
+        Return Attribute(m.Value, "value")
+    End Function
+
+    ''' <summary>An opening tag, whose quoted attribute values may hold "&gt;" as Mono writes it.</summary>
+    Shared Function Tag(name As String) As String
+        Return "<" & name & "(?:[^>""]|""[^""]*"")*>"
     End Function
 
     ''' <summary>The full name of the form field whose id ends with the given id.</summary>
@@ -128,6 +156,12 @@ Public Class Browser
         Dim m = Regex.Match(r, "<a[^>]*id=""[^""]*" & Regex.Escape(linkId) & "[^""]*""[^>]*__doPostBack\(&#39;([^&]*)&#39;,&#39;([^&]*)&#39;\)")
         Assert.True(m.Success, "no link " & linkId & " in " & r)
         Return PostBack(m.Groups(1).Value, m.Groups(2).Value, changes)
+    End Function
+
+    ''' <summary>The value of the option with this text in the select with this id.</summary>
+    Public Function OptionValue(selectId As String, text As String) As String
+        Dim list = Regex.Match(Html, "<select[^>]*id=""" & Regex.Escape(selectId) & """[^>]*>(.*?)</select>", RegexOptions.Singleline).Groups(1).Value
+        Return WebUtility.HtmlDecode(Regex.Match(list, "<option[^>]*value=""([^""]*)""[^>]*>" & Regex.Escape(text) & "</option>").Groups(1).Value)
     End Function
 
     ''' <summary>The text of the element with this id, tags removed.</summary>

@@ -70,6 +70,7 @@ Public Class UsersTests
     <InlineData("Users.aspx")>
     <InlineData("Event.aspx")>
     <InlineData("Category.aspx")>
+    <InlineData("EventDetail.aspx")>
     Sub NavigationAndLogOut(page As String)
         Dim b = Browser.SignedIn().Get(page)
         Assert.Equal("Event.aspx", b.Submit("btnEvent").Path)
