@@ -71,6 +71,7 @@ Public Class UsersTests
     <InlineData("Event.aspx")>
     <InlineData("Category.aspx")>
     <InlineData("EventDetail.aspx")>
+    <InlineData("ClosedDates.aspx")>
     Sub NavigationAndLogOut(page As String)
         Dim b = Browser.SignedIn().Get(page)
         Assert.Equal("Event.aspx", b.Submit("btnEvent").Path)
