@@ -32,7 +32,7 @@ start() {
   dotnet build "$here/src/CalendarAdmin.vbproj" -v q -nologo
   dotnet build "$here/stubs/SqlServerStandIn/SqlServerStandIn.vbproj" -v q -nologo -o "$run/standin"
 
-  pg_ctlcluster 15 main start 2>/dev/null || true
+  pg_lsclusters -h | grep -q online || { pg_ctlcluster 15 main start; touch "$run/pg-started"; }
   su postgres -c "psql -tAc \"SELECT 1 FROM pg_roles WHERE rolname='root'\"" | grep -q 1 \
     || su postgres -c "psql -qc 'CREATE ROLE root SUPERUSER LOGIN'"
   local schema=()
@@ -92,6 +92,7 @@ case "${1:-}" in
     status=0
     CALENDAR_URL="http://127.0.0.1:$web_port/" dotnet test "$here/tests/CalendarAdmin.Tests.vbproj" -nologo || status=$?
     stop
+    if [ -f "$run/pg-started" ]; then pg_ctlcluster 15 main stop; rm -f "$run/pg-started"; fi
     exit $status
     ;;
   *) echo "usage: $0 start|stop|test" >&2; exit 2 ;;
