@@ -62,6 +62,7 @@ http {
   uwsgi_temp_path $run/tmp/uwsgi;
   scgi_temp_path $run/tmp/scgi;
   client_max_body_size 10m;
+  charset utf-8;
   server {
     listen 127.0.0.1:$web_port;
     root $here/src;

@@ -15,6 +15,8 @@
         }
         function fnClickDelete(uniqueId, arg) {
             $find('mpeCategory').hide();
+            // this postback takes the place of the image button's own submit
+            if (window.event) window.event.preventDefault();
             __doPostBack(uniqueId, arg);
         }
     </script>

@@ -14,6 +14,8 @@
         }
         function fnClickDelete(uniqueId, arg) {
             $find('mpeEvent').hide();
+            // this postback takes the place of the image button's own submit
+            if (window.event) window.event.preventDefault();
             __doPostBack(uniqueId, arg);
         }
         function SaveEditEventId(id) {

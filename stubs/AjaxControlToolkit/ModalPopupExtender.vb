@@ -31,18 +31,19 @@ Namespace AjaxControlToolkit
             Dim behavior = If(String.IsNullOrEmpty(BehaviorID), ClientID, BehaviorID)
             writer.Write("<script type=""text/javascript"">(function () {" &
                 "function el(id) { return id ? document.getElementById(id) : null; }" &
-                "var b = { _id: '" & HttpUtility.JavaScriptStringEncode(behavior) & "', popup: el('" & ClientIdOf(PopupControlID) & "'), bg: null," &
-                "get_id: function () { return this._id; }, dispose: function () { }," &
-                "show: function () {" &
+                "var ajax = window.Sys && Sys.Component && Sys.Application;" &
+                "var b = ajax ? new Sys.Component() : {}; b.popup = el('" & ClientIdOf(PopupControlID) & "'); b.bg = null;" &
+                "b.show = function () {" &
                 " if (!this.bg) { this.bg = document.createElement('div'); this.bg.className = '" & HttpUtility.JavaScriptStringEncode(BackgroundCssClass) & "';" &
                 "  this.bg.style.cssText = 'position:fixed;left:0;top:0;width:100%;height:100%;z-index:10000'; document.body.appendChild(this.bg); }" &
                 " var p = this.popup; this.bg.style.display = 'block'; p.style.display = 'block'; p.style.position = 'fixed'; p.style.zIndex = 10001;" &
-                " p.style.left = Math.max(0, (window.innerWidth - p.offsetWidth) / 2) + 'px'; p.style.top = Math.max(0, (window.innerHeight - p.offsetHeight) / 2) + 'px'; }," &
-                "hide: function () { this.popup.style.display = 'none'; if (this.bg) this.bg.style.display = 'none'; } };" &
+                " p.style.left = Math.max(0, (window.innerWidth - p.offsetWidth) / 2) + 'px'; p.style.top = Math.max(0, (window.innerHeight - p.offsetHeight) / 2) + 'px'; };" &
+                "b.hide = function () { this.popup.style.display = 'none'; if (this.bg) this.bg.style.display = 'none'; };" &
                 "var c = el('" & ClientIdOf(CancelControlID) & "'); if (c) c.onclick = function () { b.hide(); return false; };" &
-                "if (window.Sys && Sys.Application && Sys.Application.addComponent) { Sys.Application.addComponent(b); }" &
-                " else { window.__modalPopups = window.__modalPopups || {}; window.__modalPopups[b._id] = b;" &
-                "  if (!window.$find) window.$find = function (id) { return window.__modalPopups[id]; }; }" &
+                "var id = '" & HttpUtility.JavaScriptStringEncode(behavior) & "';" &
+                "if (ajax) { b.set_id(id); Sys.Application.addComponent(b); }" &
+                " else { window.__modalPopups = window.__modalPopups || {}; window.__modalPopups[id] = b;" &
+                "  if (!window.$find) window.$find = function (i) { return window.__modalPopups[i]; }; }" &
                 "})();</script>")
         End Sub
 
