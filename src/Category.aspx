@@ -24,7 +24,7 @@
 <body>
     <form id="Category" runat="server">
         <asp:ScriptManager ID="SM_Category" runat="server" />
-        <asp:Image ID="imgLogo" runat="server" AlternateText="Calendar Admin" CssClass="logo" />
+        <asp:Image ID="imgLogo" runat="server" ImageUrl="~/images/logo.svg" AlternateText="Calendar Admin" />
         <asp:LinkButton ID="lnkLogout" runat="server" Text="Log out" />
         <div class="nav">
             <asp:Button ID="btnEvent" runat="server" Text="Events" />
@@ -67,8 +67,8 @@
         <asp:Panel ID="Panel1" runat="server" CssClass="modalPopup">
             <p><asp:Label ID="lblModal" runat="server" /></p>
             <p><asp:Label ID="lblModalInfo" runat="server" Text="The category leaves the list; its events keep it." /></p>
-            <asp:ImageButton ID="btnModalDelete" runat="server" AlternateText="Delete" />
-            <asp:ImageButton ID="btnModalCancel" runat="server" AlternateText="Cancel" />
+            <asp:ImageButton ID="btnModalDelete" runat="server" ImageUrl="~/images/delete.svg" AlternateText="Delete" />
+            <asp:ImageButton ID="btnModalCancel" runat="server" ImageUrl="~/images/cancel.svg" AlternateText="Cancel" />
         </asp:Panel>
         <ajax:ModalPopupExtender ID="mpeCategory" runat="server" BehaviorID="mpeCategory" PopupControlID="Panel1"
             CancelControlID="btnModalCancel" BackgroundCssClass="modalBackground" />

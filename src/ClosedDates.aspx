@@ -7,7 +7,7 @@
 </head>
 <body>
     <form id="ClosedDates" runat="server">
-        <asp:Image ID="imgLogo" runat="server" AlternateText="Calendar Admin" CssClass="logo" />
+        <asp:Image ID="imgLogo" runat="server" ImageUrl="~/images/logo.svg" AlternateText="Calendar Admin" />
         <asp:LinkButton ID="lnkLogout" runat="server" Text="Log out" />
         <div class="nav">
             <asp:Button ID="btnEvent" runat="server" Text="Events" />

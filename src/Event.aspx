@@ -26,7 +26,7 @@
 <body>
     <form id="Event" runat="server">
         <asp:ScriptManager ID="SM_Category" runat="server" />
-        <asp:Image ID="imgLogo" runat="server" AlternateText="Calendar Admin" CssClass="logo" />
+        <asp:Image ID="imgLogo" runat="server" ImageUrl="~/images/logo.svg" AlternateText="Calendar Admin" />
         <asp:LinkButton ID="lnkLogout" runat="server" Text="Log out" />
         <div class="nav">
             <asp:Button ID="btnEvent" runat="server" Text="Events" />
@@ -47,7 +47,7 @@
                 <asp:CheckBoxField DataField="iscoming_soon" HeaderText="Coming Soon" />
                 <asp:TemplateField>
                     <ItemTemplate>
-                        <asp:ImageButton ID="editImgBtn" runat="server" CommandName="Edit" OnClick="editImgBtn_Click" AlternateText="Edit" />
+                        <asp:ImageButton ID="editImgBtn" runat="server" CommandName="Edit" OnClick="editImgBtn_Click" ImageUrl="~/images/edit.svg" AlternateText="Edit" />
                         <asp:HyperLink ID="delHyperLnk" runat="server" NavigateUrl="#" Text="Delete" />
                     </ItemTemplate>
                 </asp:TemplateField>
@@ -58,8 +58,8 @@
         <asp:HiddenField ID="hdnEventTitle" runat="server" />
         <asp:Panel ID="Panel1" runat="server" CssClass="modalPopup">
             <p><asp:Label ID="lblModal" runat="server" /></p>
-            <asp:ImageButton ID="btnModalDelete" runat="server" AlternateText="Delete" />
-            <asp:ImageButton ID="btnModalCancel" runat="server" AlternateText="Cancel" />
+            <asp:ImageButton ID="btnModalDelete" runat="server" ImageUrl="~/images/delete.svg" AlternateText="Delete" />
+            <asp:ImageButton ID="btnModalCancel" runat="server" ImageUrl="~/images/cancel.svg" AlternateText="Cancel" />
         </asp:Panel>
         <ajax:ModalPopupExtender ID="mpeCategory" runat="server" BehaviorID="mpeEvent" PopupControlID="Panel1"
             CancelControlID="btnModalCancel" BackgroundCssClass="modalBackground" />

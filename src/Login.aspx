@@ -8,7 +8,7 @@
 <body>
     <form id="form1" runat="server" defaultbutton="btnLogin">
         <div class="login">
-            <asp:Image ID="imgLogo" runat="server" AlternateText="Calendar Admin" CssClass="logo" />
+            <asp:Image ID="imgLogo" runat="server" ImageUrl="~/images/logo.svg" AlternateText="Calendar Admin" />
             <h1>Sign in</h1>
             <asp:Label ID="lbl_alert_message" runat="server" CssClass="message" />
             <p><label for="txtUserName">User Id</label><br />
