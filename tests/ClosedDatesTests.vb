@@ -78,23 +78,32 @@ Public Class ClosedDatesTests
         Assert.Equal("9", Choose(b, "rbtWednesday").FormFields()("grdClosingDays$ctl01$cboEndDay"))
     End Sub
 
+    Shared Function AddRanges(b As Browser, ParamArray months As String()) As Browser
+        b.Submit("btnAddAnotherDate")
+        For Each name In months
+            b.Submit("btnAddAnotherDate", Range(name, "1", "2030", name, "2", "2030"))
+        Next
+        Return b
+    End Function
+
     <Fact>
-    Sub RangesDeletedOneOrAllThenOpenRemovesClosing()
+    Sub RangesDeletedOneOrAllAndOpenRemovesClosingWithRanges()
         Dim b = SaveOpen(Browser.SignedIn().Get("ClosedDates.aspx"), "rbtFridays")
-        SaveClosing(b, "rbtFridays", "Friday closing").Submit("btnAddAnotherDate")
-        b.Submit("btnAddAnotherDate", Range("June", "1", "2030", "June", "2", "2030"))
-        b.Submit("btnAddAnotherDate", Range("July", "1", "2030", "July", "2", "2030"))
-        b.Submit("btnAddAnotherDate", Range("August", "1", "2030", "August", "2", "2030"))
+        AddRanges(SaveClosing(b, "rbtFridays", "Friday closing"), "June", "July", "August")
         Assert.Equal(3, RangeRows(b))
         b.Submit(Regex.Match(b.Html, "grdClosingDays\$ctl01\$btnGrdDeleteDtRange").Value)
         Assert.Equal(2, RangeRows(b))
+
+        SaveOpen(b, "rbtFridays")
+        Assert.True(Checked(Choose(b, "rbtFridays"), "rbtOpen"))
+        SaveClosing(b, "rbtFridays", "Friday closing")
+        Assert.Equal(0, RangeRows(b))     ' the ranges went with the closing
+
+        AddRanges(b, "September", "October")
         b.Submit("btnClearAllDtranges")
         Assert.Equal(0, RangeRows(b))
         Assert.True(Checked(Choose(b, "rbtFridays"), "rbtClosed"))
         Assert.Equal("Friday closing", b.InputValue("txtClosedMsg"))
-
-        SaveOpen(b, "rbtFridays")
-        Assert.True(Checked(Choose(b, "rbtFridays"), "rbtOpen"))
     End Sub
 
     <Fact>
