@@ -32,7 +32,7 @@ start() {
   dotnet build "$here/src/CalendarAdmin.vbproj" -v q -nologo
   dotnet build "$here/stubs/SqlServerStandIn/SqlServerStandIn.vbproj" -v q -nologo -o "$run/standin"
 
-  pg_lsclusters -h | grep -q online || { pg_ctlcluster 15 main start; touch "$run/pg-started"; }
+  pg_ctlcluster 15 main status > /dev/null 2>&1 || { pg_ctlcluster 15 main start; touch "$run/pg-started"; }
   su postgres -c "psql -tAc \"SELECT 1 FROM pg_roles WHERE rolname='root'\"" | grep -q 1 \
     || su postgres -c "psql -qc 'CREATE ROLE root SUPERUSER LOGIN'"
   local schema=()
