@@ -433,13 +433,6 @@ Public Class EventEditorPage
                     cmdInsert.CommandText = "select isnull(max(event_id),0) As Event_id from event_master"
                     eid = cmdInsert.ExecuteScalar()
 
-                    ' hdnSubSave is Y only while an add-another handler is calling in. Keeping the
-                    ' new id here lets later add-another clicks insert child rows for this event
-                    ' instead of creating another master row.
-                    If hdnSubSave.Value = "Y" Then
-                        hdnSubSaveId.Value = eid
-                    End If
-
                     ' The sender decides which child sections are written. A full Save writes
                     ' every section that has input. Each add-another button passes itself in, and
                     ' only its own section is written, in the same transaction as the master row.
@@ -448,9 +441,7 @@ Public Class EventEditorPage
                             If Not Me.Validate_Date() Then
                                 ' Exit Sub skips Commit, and closing the connection in Finally
                                 ' rolls the pending transaction back, so the master row just
-                                ' written is gone. Clearing hdnSubSaveId makes the next attempt
-                                ' insert it again.
-                                hdnSubSaveId.Value = ""
+                                ' written is gone and hdnSubSaveId keeps what it held before.
                                 Exit Sub
                             Else
                                 If Me.cboStartMonth.SelectedValue <> "Month" Or Me.cboStartDay.SelectedValue <> "Day" Or Me.cboStartYear.SelectedValue <> "Year" Or Me.cboEndMonth.SelectedValue <> "Month" Or Me.cboEndDay.SelectedValue <> "Day" Or Me.cboEndYear.SelectedValue <> "Year" Then
@@ -521,6 +512,12 @@ Public Class EventEditorPage
                     End Select
 
                     sqltran.Commit()
+                    ' hdnSubSave is Y only while an add-another handler is calling in. Keeping the
+                    ' id once the master row is committed lets later add-another clicks insert
+                    ' child rows for this event instead of creating another master row.
+                    If hdnSubSave.Value = "Y" Then
+                        hdnSubSaveId.Value = eid
+                    End If
                     ' There is no redirect while hdnSubSave is Y. After an add-another click the
                     ' page stays open with hdnSubSaveId set, so more rows can be added. The final
                     ' Save, with hdnSubSave back at N, returns to the event list.

@@ -107,6 +107,13 @@ Public Class ClosedDatesTests
     End Sub
 
     <Fact>
+    Sub RangesStayInTheOrderTheyWereAdded()
+        Dim b = SaveOpen(Browser.SignedIn().Get("ClosedDates.aspx"), "rbtSatardays")
+        AddRanges(SaveClosing(b, "rbtSatardays", "Saturday closing"), "March", "July").Submit("btnSave")
+        Assert.Equal({"March", "July"}, {b.FormFields()("grdClosingDays$ctl01$cboStartMonth"), b.FormFields()("grdClosingDays$ctl02$cboStartMonth")})
+    End Sub
+
+    <Fact>
     Sub SingleClosedDaysAddedEditedAndDeleted()
         Dim b = Browser.SignedIn().Get("ClosedDates.aspx").Submit("btnAddSingleDay")
         Assert.Contains("cboSingleDayMonth", b.Html)

@@ -123,6 +123,27 @@ Public Class EventTests
     End Sub
 
     <Fact>
+    Sub RefusedClickNeitherLosesNorDoublesNewEvent()
+        ' a contact refused on Add Another Contact, then given its phone
+        Dim b = NewEditor()
+        b.Submit("btnAddAnotherContact", Changes(Basics(b, "Second Try " & Run) & "txtContactName=Eve"))
+        Assert.Equal("* You must provide a contact phone no!", b.Text("lblMessage"))
+        b.Submit("btnAddAnotherContact", Changes("txtContactPhoneNo=556"))
+        b.Submit("btnSaveEventDetail", Changes(Range("Start", "April", "1", "2035") & Range("End", "April", "2", "2035")))
+        Assert.Contains("Sunday, April 01, 2035-Monday, April 02, 2035", b.Row("Second Try " & Run))
+        Assert.Equal({"Eve"}, Values(Open(b, "Second Try " & Run), "txtCntName"))
+
+        ' a contact stored on Add Another Contact, then a refused date range on Save
+        b = NewEditor()
+        b.Submit("btnAddAnotherContact", Changes(Basics(b, "Third Try " & Run) & "txtContactName=Flo|txtContactPhoneNo=557"))
+        b.Submit("btnSaveEventDetail", Changes(Range("Start", "February", "30", "2035") & Range("End", "March", "2", "2035")))
+        Assert.Equal("* Please enter a valid date range!", b.Text("lblMessage"))
+        b.Submit("btnSaveEventDetail", Changes("cboStartMonth=March|cboStartDay=1"))
+        Assert.Single(Regex.Matches(b.Html, ">Third Try " & Run & "<"))
+        Assert.Equal({"Flo"}, Values(Open(b, "Third Try " & Run), "txtCntName"))
+    End Sub
+
+    <Fact>
     Sub UpdateStoresListedRowsAndNewOnes()
         Dim b = NewEditor()
         b.Submit("btnSaveEventDetail", Changes(Basics(b, "Autumn Talk " & Run) & Range("Start", "October", "1", "2031") & Range("End", "October", "2", "2031") &

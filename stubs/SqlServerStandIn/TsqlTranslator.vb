@@ -1,6 +1,6 @@
 ' SQL Server stand-in (see Program.vb): turns the T-SQL that the pages and the schema script send
 ' into PostgreSQL by general rules: functions, types, identity columns, column aliases, INSERT
-' without a column list, CREATE PROCEDURE and stored procedure calls.
+' without a column list, row order of a plain SELECT, CREATE PROCEDURE and stored procedure calls.
 Imports System.Collections.Concurrent
 Imports System.Text.RegularExpressions
 Imports Npgsql
@@ -9,6 +9,7 @@ Public Class TsqlTranslator
 
     Const Options As RegexOptions = RegexOptions.IgnoreCase Or RegexOptions.Singleline
     Shared ReadOnly InsertColumns As New ConcurrentDictionary(Of String, String)
+    Shared ReadOnly PrimaryKeys As New ConcurrentDictionary(Of String, String)
     Shared ReadOnly DateParts As New Dictionary(Of String, String)(StringComparer.OrdinalIgnoreCase) From {
         {"weekday", "FMDay"}, {"dw", "FMDay"}, {"month", "FMMonth"}, {"mm", "FMMonth"}, {"m", "FMMonth"},
         {"day", "FMDD"}, {"dd", "FMDD"}, {"d", "FMDD"}, {"year", "YYYY"}, {"yy", "YYYY"}, {"yyyy", "YYYY"}}
@@ -58,6 +59,14 @@ Public Class TsqlTranslator
             Dim columns = InsertColumns.GetOrAdd(table, Function(t) ColumnsWithoutIdentity(t))
             sql = sql.Substring(0, insert.Groups(1).Index + insert.Groups(1).Length) & "(" & columns & ")" & sql.Substring(insert.Groups(1).Index + insert.Groups(1).Length)
         End If
+
+        ' SQL Server reads a single table through its clustered primary key, so a SELECT with no
+        ' order of its own gives the rows in key order. PostgreSQL gives them in storage order.
+        Dim plain = Regex.Match(sql, "^\s*SELECT\b.*?\bFROM\s+(\w+)\s*(?:WHERE\b.*)?$", Options)
+        If plain.Success AndAlso Not Regex.IsMatch(sql, "\b(?:JOIN|ORDER\s+BY|GROUP\s+BY|UNION|MAX|MIN|COUNT|SUM|AVG)\b", Options) Then
+            Dim key = PrimaryKeys.GetOrAdd(plain.Groups(1).Value.ToLowerInvariant(), Function(t) PrimaryKey(t))
+            If key <> "" Then sql = sql.TrimEnd() & " ORDER BY """ & key & """"
+        End If
         Return sql
     End Function
 
@@ -97,6 +106,13 @@ Public Class TsqlTranslator
                 End While
             End Using
             Return String.Join(",", columns)
+        End Using
+    End Function
+
+    Function PrimaryKey(table As String) As String
+        Using cmd As New NpgsqlCommand("SELECT a.attname FROM pg_index i JOIN pg_attribute a ON a.attrelid = i.indrelid AND a.attnum = i.indkey[0] WHERE i.indisprimary AND i.indrelid = to_regclass(@t)", conn)
+            cmd.Parameters.AddWithValue("t", table)
+            Return If(cmd.ExecuteScalar(), "").ToString()
         End Using
     End Function
 
