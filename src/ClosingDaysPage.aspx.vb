@@ -32,11 +32,10 @@ Partial Public Class ClosingDaysPage
                 Call Bind_Single_Close_Date()
                 'To SET The MESSAGE FOR SINGLE DAY CLOSED
                 txtSingleDayClosedMsg.Text = ""
+                ' Hidden on the first request, even after the bind above has shown it. Later
+                ' requests keep it as the last one left it; btnAddSingleDay_Click shows it.
+                pnlSingleDtRange.Visible = False
             End If
-            ' Hidden on every request, including after the first-load bind above has shown it.
-            ' Event handlers that run later in the request, such as btnAddSingleDay_Click, can
-            ' show it again.
-            pnlSingleDtRange.Visible = False
         End If
     End Sub
 
@@ -786,7 +785,7 @@ Partial Public Class ClosingDaysPage
             grdAnotherDateRange.DataBind()
             ' Overwritten by the reset below, so the message box ends empty after every bind.
             txtSingleDayClosedMsg.Text = (ds.Tables(0).Rows(0)("Message"))
-            ' Shown only when single days exist, since Page_Load hides the panel on every request.
+            ' Shown when single days exist. On the first request Page_Load hides it again.
             pnlSingleDtRange.Visible = True
         Else
             grdAnotherDateRange.DataBind()
@@ -974,6 +973,8 @@ Partial Public Class ClosingDaysPage
                     txtSingleDayClosedMsg.Text = ""
                 End Try
                 btnGrdEdit.Text = "Edit >"
+                ' The grid was rebound above, so the rows left in this loop are no longer its own.
+                Exit For
             Else
                 btnGrdEdit.Text = "Edit >"
             End If

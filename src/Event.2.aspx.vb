@@ -15,22 +15,25 @@ Partial Public Class WebForm1
 
         Conn.ConnectionString = ConfigurationManager.ConnectionStrings("CalendarConnStr").ConnectionString
         Conn.Open()
+        Try
+            If Not IsPostBack Then
 
-        If Not IsPostBack Then
+                Bind_Category_data()
 
-            Bind_Category_data()
+            End If
 
-        End If
-
-        If Session("EVENT_ID") <> "" Then
-            btnSaveEventDetail.CommandName = "Update"
-            btnSaveEventDetail.Text = "Update >"
-            Bind_For_Edit()
-            Bind_Contact_Data()
-        End If
-        Conn.Close()
+            If Session("EVENT_ID") <> "" Then
+                btnSaveEventDetail.CommandName = "Update"
+                btnSaveEventDetail.Text = "Update >"
+                Bind_For_Edit()
+                Bind_Contact_Data()
+            End If
+        Finally
+            Conn.Close()
+        End Try
         Dim i As Integer
-        i = grdContact.Rows.Count
+        ' The blank row that stands in for no contacts has no cells and is not counted.
+        i = grdContact.Rows.Cast(Of GridViewRow).Count(Function(r) r.Cells.Count > 0)
         lblContNo.Text = i + 1
 
 
@@ -202,10 +205,10 @@ Partial Public Class WebForm1
                 lbl_alert_message.Text = "Please enter Short Description"
                 Exit Sub
 
-            ElseIf cboStartMonth.SelectedValue.Trim() = "Month" And cboStartDay.SelectedValue.Trim() = "Day" And cboStartYear.SelectedValue.Trim() = "Year" Then
+            ElseIf cboStartMonth.SelectedValue.Trim() = "Month" Or cboStartDay.SelectedValue.Trim() = "Day" Or cboStartYear.SelectedValue.Trim() = "Year" Then
                 lbl_alert_message.Text = "Please Select Start Date"
                 Exit Sub
-            ElseIf cboEndMonth.SelectedValue.Trim() = "Month" And cboEndDay.SelectedValue.Trim() = "Day" And cboEndYear.SelectedValue.Trim() = "Year" Then
+            ElseIf cboEndMonth.SelectedValue.Trim() = "Month" Or cboEndDay.SelectedValue.Trim() = "Day" Or cboEndYear.SelectedValue.Trim() = "Year" Then
                 lbl_alert_message.Text = "Please Select End Date"
                 Exit Sub
             End If
@@ -278,7 +281,8 @@ Partial Public Class WebForm1
             Else
                 isSaturday = False
             End If
-            If Not hdnUpdateEventId.Value = "" And hdnSubSave.Value = "Y" Then
+            ' Once the event is stored, a further Save updates it.
+            If Not hdnUpdateEventId.Value = "" Then
 
                 Dim cmdUpdateEvent As New SqlCommand
                 Conn.Open()
@@ -330,7 +334,7 @@ Partial Public Class WebForm1
                 Dim tran2 As SqlTransaction = Conn.BeginTransaction()
                 cmdSaveEventDetail.Transaction = tran2
                 Try
-                    cmdSaveEventDetail.CommandText = "insert into event_master(event_title, event_category, short_description,long_description,status,iscoming_soon,is_everyday,on_sundays,on_mondays,on_tuesdays,on_wednesdays,on_thursdays,on_fridays, on_saturdays, timing,event_logo,created_by,created_on,del_status)  VALUES (@event_title, @event_category, @short_description, @long_description, @status, @iscoming_soon, @is_everyday,@on_sundays,@on_mondays,@on_tuesdays,@on_wednesdays,@on_thursdays,@on_fridays,@on_saturdays,@timing,'Logo',1,getdate(),'True')"
+                    cmdSaveEventDetail.CommandText = "insert into event_master(event_title, event_category, short_description,long_description,status,iscoming_soon,is_everyday,on_sundays,on_mondays,on_tuesdays,on_wednesdays,on_thursdays,on_fridays, on_saturdays, timing,event_logo,created_by,created_on,del_status)  VALUES (@event_title, @event_category, @short_description, @long_description, @status, @iscoming_soon, @is_everyday,@on_sundays,@on_mondays,@on_tuesdays,@on_wednesdays,@on_thursdays,@on_fridays,@on_saturdays,@timing,'Logo',1,getdate(),'True'); select scope_identity()"
                     cmdSaveEventDetail.Parameters.AddWithValue("@event_title", txtEventTitle.Text.Trim())
                     cmdSaveEventDetail.Parameters.AddWithValue("@event_category", cboCategory.SelectedValue)
                     cmdSaveEventDetail.Parameters.AddWithValue("@short_description", txtShortDescription.Text.Trim())
@@ -347,12 +351,10 @@ Partial Public Class WebForm1
                     cmdSaveEventDetail.Parameters.AddWithValue("@on_saturdays", CStr(isSaturday))
                     cmdSaveEventDetail.Parameters.AddWithValue("@timing", txtTimeofDay.Text.Trim())
 
-                    cmdSaveEventDetail.ExecuteNonQuery()
+                    ' The insert gives back the new row's identity.
+                    Dim id As Integer = cmdSaveEventDetail.ExecuteScalar()
 
                     cmdSaveEventDetail.Parameters.Clear()
-                    cmdSaveEventDetail.CommandText = "select isnull(max(event_id),0) As Event_id from event_master"
-                    Dim id As Integer = cmdSaveEventDetail.ExecuteScalar()
-                    hdnUpdateEventId.Value = id
                     cmdSaveEventDetail.CommandText = "insert into event_daterange(event_id, start_date, end_date) VALUES (" & id & ", @start_date, @end_date) "
                     cmdSaveEventDetail.Parameters.AddWithValue("@start_date", StartDate.Trim() & " ")
                     cmdSaveEventDetail.Parameters.AddWithValue("@end_date", EndDate.Trim() & " ")
@@ -373,6 +375,8 @@ Partial Public Class WebForm1
                     End If
 
                     tran2.Commit()
+                    ' Kept only once committed, so a failed save leaves the next one to insert.
+                    hdnUpdateEventId.Value = id
                     lbl_alert_message.Text = "Event Details Saved... "
                 Catch ex As Exception
 
@@ -589,7 +593,7 @@ Partial Public Class WebForm1
 
         End If
 
-        count = grdContact.Rows.Count
+        count = grdContact.Rows.Cast(Of GridViewRow).Count(Function(r) r.Cells.Count > 0)
         lblContNo.Text = count + 1
     End Sub
 
@@ -628,9 +632,12 @@ Partial Public Class WebForm1
             btnSaveEventDetail_Click("", e)
         End If
         Bind_Contact_Data()
-        txtContactName.Text = ""
-        txtContactEmail.Text = ""
-        txtContactPhoneNo.Text = ""
+        ' The entry is kept when the save above stopped and stored no event.
+        If hdnUpdateEventId.Value <> "" Then
+            txtContactName.Text = ""
+            txtContactEmail.Text = ""
+            txtContactPhoneNo.Text = ""
+        End If
         hdnSubSave.Value = "N"
     End Sub
 End Class

@@ -113,6 +113,8 @@ Public Class _Event
         Catch ex As Exception
             lblMessage.Text = "There is some problem in connecting the database. Please try again later. "
             Exit Sub
+        Finally
+            Conn.Close()
         End Try
         Bind_EventsList_data()
     End Sub

@@ -87,6 +87,7 @@ Public Class EventEditorPage
         ' A missing session value compares equal to an empty string in VB, so a new session is
         ' also sent to the login page.
         If (Session("user_id") = "") Then
+            Conn.Close()
             Response.Redirect("Login.aspx")
         Else
 
@@ -132,9 +133,10 @@ Public Class EventEditorPage
         cmdDateRange.Connection = Conn
         cmdDateRange.CommandText = "SELECT MIN(start_date) FROM event_daterange WHERE event_id=" & eventId & ""
         Try
-            ' MIN returns NULL when the event has no date ranges. The conversion to DateTime then
-            ' fails, and the catch shows the database message instead.
-            Min_start_date = cmdDateRange.ExecuteScalar()
+            ' MIN returns NULL when the event has no date ranges. Such an event has no first day
+            ' yet, so it is taken as still to come.
+            Dim minStart As Object = cmdDateRange.ExecuteScalar()
+            Min_start_date = If(IsDBNull(minStart), Date.MaxValue, minStart)
 
             ' The label is only ever made visible here, once the earliest start date is today or
             ' already past.
@@ -406,14 +408,16 @@ Public Class EventEditorPage
                         ' VB turns each Boolean into the text True or False, which SQL Server
                         ' converts to 1 or 0 for the flag columns. A new event always starts with
                         ' del_status set to True.
-                        cmdInsert.CommandText = "insert into event_master(event_title, event_category, short_description,long_description,status,iscoming_soon,is_everyday,on_sundays,on_mondays,on_tuesdays,on_wednesdays,on_thursdays,on_fridays, on_saturdays, timing,created_by,created_on,del_status,dt_range_status) " & " VALUES (@event_title , @event_category, @short_description, @long_description, '" & activestatus & "', '" & coming_soon & "', '" & eve_day & "','" & sun_day & "','" & mon_day & "','" & tue_day & "','" & wed_day & "','" & thurs_day & "'," & "'" & fri_day & "','" & sat_day & "',@timing,@created_by,getdate(),'True','" & daterng_status & "')"
+                        cmdInsert.CommandText = "insert into event_master(event_title, event_category, short_description,long_description,status,iscoming_soon,is_everyday,on_sundays,on_mondays,on_tuesdays,on_wednesdays,on_thursdays,on_fridays, on_saturdays, timing,created_by,created_on,del_status,dt_range_status) " & " VALUES (@event_title , @event_category, @short_description, @long_description, '" & activestatus & "', '" & coming_soon & "', '" & eve_day & "','" & sun_day & "','" & mon_day & "','" & tue_day & "','" & wed_day & "','" & thurs_day & "'," & "'" & fri_day & "','" & sat_day & "',@timing,@created_by,getdate(),'True','" & daterng_status & "'); select scope_identity()"
                         cmdInsert.Parameters.AddWithValue("@event_title", Me.txtEventTitle.Text.Trim())
                         cmdInsert.Parameters.AddWithValue("@event_category", cboCategory.SelectedValue)
                         cmdInsert.Parameters.AddWithValue("@short_description", Me.txtShortDescription.Text.Trim())
                         cmdInsert.Parameters.AddWithValue("@long_description", Me.txtLongDescription.Text.Trim())
                         cmdInsert.Parameters.AddWithValue("@timing", txtTimeofDay.Text.Trim())
                         cmdInsert.Parameters.AddWithValue("@created_by", Session("user_id"))
-                        cmdInsert.ExecuteNonQuery()
+                        ' The insert gives back the new row's identity. Every child row below is
+                        ' keyed to eid.
+                        eid = cmdInsert.ExecuteScalar()
                     Else
                         cmdInsert.Parameters.Clear()
                         cmdInsert.CommandText = "UPDATE event_master SET event_title=@event_title," & "event_category =@event_category, short_description=@short_description ," & "long_description =@long_description, status = '" & activestatus & "'," & "iscoming_soon = '" & coming_soon & "',is_everyday='" & eve_day & "'," & "on_sundays='" & sun_day & "', on_mondays='" & mon_day & "'," & "on_tuesdays='" & tue_day & "', on_wednesdays='" & wed_day & "'," & "on_thursdays='" & thurs_day & "', on_fridays='" & fri_day & "', " & "on_saturdays='" & sat_day & "', timing=@timing," & "created_by=@created_by ,dt_range_status='" & daterng_status & "' " & "WHERE event_id=@event_id "
@@ -425,13 +429,8 @@ Public Class EventEditorPage
                         cmdInsert.Parameters.AddWithValue("@created_by", Session("user_id"))
                         cmdInsert.Parameters.AddWithValue("@event_id", hdnSubSaveId.Value.Trim())
                         cmdInsert.ExecuteNonQuery()
+                        eid = hdnSubSaveId.Value
                     End If
-
-                    ' eid is the largest event_id in event_master, read inside the same
-                    ' transaction right after the insert or update above. Every child row below is
-                    ' keyed to it, not to hdnSubSaveId.
-                    cmdInsert.CommandText = "select isnull(max(event_id),0) As Event_id from event_master"
-                    eid = cmdInsert.ExecuteScalar()
 
                     ' The sender decides which child sections are written. A full Save writes
                     ' every section that has input. Each add-another button passes itself in, and
@@ -1009,6 +1008,7 @@ Public Class EventEditorPage
 
         ' Validate_Date fills StartDate and EndDate, which the insert below uses.
         If Not Me.Validate_Date() Then
+            Conn.Close()
             Exit Sub
         Else
             If Me.cboStartMonth.SelectedValue <> "Month" Or Me.cboStartDay.SelectedValue <> "Day" Or Me.cboStartYear.SelectedValue <> "Year" Or Me.cboEndMonth.SelectedValue <> "Month" Or Me.cboEndDay.SelectedValue <> "Day" Or Me.cboEndYear.SelectedValue <> "Year" Then
@@ -1025,6 +1025,8 @@ Public Class EventEditorPage
                 End Try
             End If
         End If
+        ' Also closed when the lists were left untouched and nothing was inserted.
+        Conn.Close()
     End Sub
 
     ''' <summary>

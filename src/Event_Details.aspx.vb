@@ -14,18 +14,20 @@ Partial Public Class Sample
     Protected Sub Page_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
         Conn.ConnectionString = ConfigurationManager.ConnectionStrings("CalendarConnStr").ConnectionString
         Conn.Open()
-        If Not IsPostBack Then
-            Bind_Category_data()
-        End If
-        If Session("EVENT_ID") <> "" Then
-            btnSaveEventDetail.CommandName = "Update"
-            btnSaveEventDetail.Text = "Update >"
-            Bind_For_Edit()
-            Bind_Contact_Data()
-            Bind_AddAother_DateRange_to_Grid()
-        End If
-
-        Conn.Close()
+        Try
+            If Not IsPostBack Then
+                Bind_Category_data()
+            End If
+            If Session("EVENT_ID") <> "" Then
+                btnSaveEventDetail.CommandName = "Update"
+                btnSaveEventDetail.Text = "Update >"
+                Bind_For_Edit()
+                Bind_Contact_Data()
+                Bind_AddAother_DateRange_to_Grid()
+            End If
+        Finally
+            Conn.Close()
+        End Try
     End Sub
     Protected Sub btnEvent_Click(ByVal sender As Object, ByVal e As EventArgs) Handles btnEvent.Click
         Response.Redirect("Event.aspx")
@@ -216,33 +218,39 @@ Partial Public Class Sample
                 trans = Conn.BeginTransaction
                 cmdComm.Transaction = trans
                 Try
+                    ' Each statement gives back the event's id: the new row's identity, or the id of
+                    ' the row that an add-another click stored, whose fields are updated instead.
                     If hdnSubSaveId.Value = "" Then
 
                         cmdComm.CommandText = "insert into event_master(event_title, event_category, short_description,long_description,status,iscoming_soon,is_everyday,on_sundays,on_mondays,on_tuesdays,on_wednesdays,on_thursdays,on_fridays, on_saturdays, timing,event_logo,created_by,created_on,del_status) " & _
             " VALUES (@event_title, @event_category, @short_description, " & _
             " @long_description, @status, @iscoming_soon, @is_everyday,@on_sundays,@on_mondays," & _
-            "@on_tuesdays,@on_wednesdays,@on_thursdays,@on_fridays,@on_saturdays,@timing,'Logo',1,getdate(),'True')"
-                        cmdComm.Parameters.AddWithValue("@event_title", txtEventTitle.Text.Trim())
-                        cmdComm.Parameters.AddWithValue("@event_category", cboCategory.SelectedValue)
-                        cmdComm.Parameters.AddWithValue("@short_description", txtShortDescription.Text.Trim())
-                        cmdComm.Parameters.AddWithValue("@long_description", txtLongDescription.Text.Trim())
-                        cmdComm.Parameters.AddWithValue("@status", eve_status)
-                        cmdComm.Parameters.AddWithValue("@iscoming_soon", is_coming_soon)
-                        cmdComm.Parameters.AddWithValue("@is_everyday", is_everyday)
-                        cmdComm.Parameters.AddWithValue("@on_sundays", is_sundays)
-                        cmdComm.Parameters.AddWithValue("@on_mondays", is_mondays)
-                        cmdComm.Parameters.AddWithValue("@on_tuesdays", is_tuesdays)
-                        cmdComm.Parameters.AddWithValue("@on_wednesdays", is_wednesdays)
-                        cmdComm.Parameters.AddWithValue("@on_thursdays", is_thursdays)
-                        cmdComm.Parameters.AddWithValue("@on_fridays", is_fridays)
-                        cmdComm.Parameters.AddWithValue("@on_saturdays", is_saturdays)
-                        cmdComm.Parameters.AddWithValue("@timing", txtTimeofDay.Text.Trim())
-                        cmdComm.ExecuteNonQuery()
-                        cmdComm.Parameters.Clear()
+            "@on_tuesdays,@on_wednesdays,@on_thursdays,@on_fridays,@on_saturdays,@timing,'Logo',1,getdate(),'True'); select scope_identity()"
+                    Else
+                        cmdComm.CommandText = "UPDATE event_master SET event_title=@event_title,event_category =@event_category, " & _
+                          "short_description=@short_description ,long_description =@long_description, status = @status,iscoming_soon = @iscoming_soon,is_everyday=@is_everyday,on_sundays=@on_sundays, " & _
+                          "on_mondays=@on_mondays,on_tuesdays=@on_tuesdays, on_wednesdays=@on_wednesdays,on_thursdays=@on_thursdays, on_fridays=@on_fridays, on_saturdays=@on_saturdays, " & _
+                          "timing=@timing WHERE event_id=@event_id; select @event_id"
+                        cmdComm.Parameters.AddWithValue("@event_id", hdnSubSaveId.Value)
                     End If
-
-                    cmdComm.CommandText = "select isnull(max(event_id),0) As Event_id from event_master"
+                    cmdComm.Parameters.AddWithValue("@event_title", txtEventTitle.Text.Trim())
+                    cmdComm.Parameters.AddWithValue("@event_category", cboCategory.SelectedValue)
+                    cmdComm.Parameters.AddWithValue("@short_description", txtShortDescription.Text.Trim())
+                    cmdComm.Parameters.AddWithValue("@long_description", txtLongDescription.Text.Trim())
+                    cmdComm.Parameters.AddWithValue("@status", eve_status)
+                    cmdComm.Parameters.AddWithValue("@iscoming_soon", is_coming_soon)
+                    cmdComm.Parameters.AddWithValue("@is_everyday", is_everyday)
+                    cmdComm.Parameters.AddWithValue("@on_sundays", is_sundays)
+                    cmdComm.Parameters.AddWithValue("@on_mondays", is_mondays)
+                    cmdComm.Parameters.AddWithValue("@on_tuesdays", is_tuesdays)
+                    cmdComm.Parameters.AddWithValue("@on_wednesdays", is_wednesdays)
+                    cmdComm.Parameters.AddWithValue("@on_thursdays", is_thursdays)
+                    cmdComm.Parameters.AddWithValue("@on_fridays", is_fridays)
+                    cmdComm.Parameters.AddWithValue("@on_saturdays", is_saturdays)
+                    cmdComm.Parameters.AddWithValue("@timing", txtTimeofDay.Text.Trim())
                     newStatus = cmdComm.ExecuteScalar()
+                    cmdComm.Parameters.Clear()
+
                     If hdnSubSave.Value = "Y" Then
                         hdnSubSaveId.Value = newStatus
                     End If
@@ -295,12 +303,12 @@ Partial Public Class Sample
                     If hdnSubSaveId.Value = "" Then
                         lblMessage.Text = "Event Details Saved... "
                         hdnSubSaveId.Value = ""
-                        Response.Redirect("Event.aspx")
+                        Response.Redirect("Event.aspx", False)
                     Else
                         If hdnSubSaveId.Value <> "" And hdnSubSave.Value = "N" Then
                             lblMessage.Text = "Event Details Saved... "
                             hdnSubSaveId.Value = ""
-                            Response.Redirect("Event.aspx")
+                            Response.Redirect("Event.aspx", False)
                         End If
                     End If
                 Catch ex As Exception

@@ -30,7 +30,11 @@ Partial Public Class Login
             Ada.SelectCommand.Parameters.AddWithValue("@Userid", txtUserName.Text.Trim)
             Ada.SelectCommand.Parameters.AddWithValue("@upassword", txtPassword.Text.Trim)
             Dim ds As New DataSet
-            Ada.Fill(ds, "User")
+            Try
+                Ada.Fill(ds, "User")
+            Finally
+                Conn.Close()
+            End Try
             If ds.Tables(0).Rows.Count = 0 Then
                 lbl_alert_message.Text = "* No such user exist."
             Else

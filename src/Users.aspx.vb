@@ -32,7 +32,11 @@ Partial Class Users
         Dim DA As New SqlDataAdapter(SqlQuery, Connection)
         Dim DS As New DataSet()
 
-        DA.Fill(DS, "user_master")
+        Try
+            DA.Fill(DS, "user_master")
+        Finally
+            Connection.Close()
+        End Try
         If DS.Tables(0).Rows.Count > 0 Then
 
             gdv_user.DataSource = DS
@@ -91,6 +95,7 @@ Partial Class Users
             Catch ex As Exception
 
                 lbl_alert_message.Text = "There is some problem in connecting the database. Please try again later. "
+                Connection.Close()
                 Exit Sub
             End Try
             Connection.Close()
@@ -116,6 +121,7 @@ Partial Class Users
             Catch ex As Exception
 
                 lbl_alert_message.Text = "There is some problem in connecting the database. Please try again later. "
+                Connection.Close()
                 Exit Sub
             End Try
             Connection.Close()
@@ -172,6 +178,7 @@ Partial Class Users
                 Catch ex As Exception
 
                     lbl_alert_message.Text = "There is some problem in connecting the database. Please try again later. "
+                    Connection.Close()
                     Exit Sub
                 End Try
                 Connection.Close()

@@ -12,20 +12,26 @@ Public Class showEventLogo
         cnn.ConnectionString = ConfigurationManager.ConnectionStrings("CalendarConnStr").ConnectionString
         cnn.Open()
         Dim rdr As SqlDataReader
+        Try
+            Dim selcmd As String = "Select event_graphics from event_logo where event_logo_id=@ImageId"
+            Dim cmd As New SqlCommand(selcmd, cnn)
+            cmd.Parameters.Add("@ImageId", SqlDbType.Int).Value = context.Request.QueryString("id")
+            cmd.Prepare()
 
-        Dim selcmd As String = "Select event_graphics from event_logo where event_logo_id=@ImageId"
-        Dim cmd As New SqlCommand(selcmd, cnn)
-        cmd.Parameters.Add("@ImageId", SqlDbType.Int).Value = context.Request.QueryString("id")
-        cmd.Prepare()
-
-        ' execute command
-        rdr = cmd.ExecuteReader()
-        rdr.Read()
-        Dim bytes As Byte() = rdr("event_graphics")
-        context.Response.ContentType = "image/*"
-        context.Response.BinaryWrite(bytes)
-
-
+            ' execute command
+            rdr = cmd.ExecuteReader()
+            ' No row for the id, or a row without an image, is answered as not found.
+            If Not rdr.Read() OrElse IsDBNull(rdr("event_graphics")) Then
+                context.Response.StatusCode = 404
+                Exit Sub
+            End If
+            Dim bytes As Byte() = rdr("event_graphics")
+            context.Response.ContentType = "image/*"
+            context.Response.BinaryWrite(bytes)
+        Finally
+            If rdr IsNot Nothing Then rdr.Close()
+            cnn.Close()
+        End Try
     End Sub
 
     ReadOnly Property IsReusable() As Boolean Implements IHttpHandler.IsReusable

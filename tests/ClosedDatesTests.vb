@@ -123,12 +123,14 @@ Public Class ClosedDatesTests
         Dim message = "Stocktaking " & Guid.NewGuid().ToString("N").Substring(0, 6)
         b.Submit("btnAddSingleDay")
         b.Submit("btnSave", ("cboSingleDayMonth", "March"), ("cboSingleDayDay", "3"), ("cboSingleDayYear", "2030"), ("txtSingleDayClosedMsg", message))
+        b.Submit("btnAddSingleDay", ("cboSingleDayMonth", "March"), ("cboSingleDayDay", "9"), ("cboSingleDayYear", "2030"))
         Dim rows = Regex.Matches(b.Html, "name=""(grdAnotherDateRange\$ctl\d+\$)btnGrdEditDtRange""").Cast(Of Match).Select(Function(m) m.Groups(1).Value).ToList()
-        Dim row = rows.Last()
+        Dim row = rows(rows.Count - 2)     ' not the last row
         Assert.Equal("March", b.FormFields()(row & "cboStartMonth"))
 
         b.Submit(row & "btnGrdEditDtRange")
         Assert.Equal(message, b.InputValue("txtSingleDayClosedMsg"))
+        Assert.Contains("cboSingleDayMonth", b.Html)     ' the entry lists stay open
         Assert.Equal("Update >", b.InputValue(row & "btnGrdEditDtRange"))
         b.Submit(row & "btnGrdEditDtRange", (row & "cboStartDay", "4"), ("txtSingleDayClosedMsg", message & "!"))
         Assert.Equal("4", b.FormFields()(row & "cboStartDay"))

@@ -113,13 +113,18 @@ Public Class EventTests
         b.SubmitFiles("btnAnotherEventLogo", {("fuEventsLogo", EventPng)})
         Assert.Contains("showEventLogo.ashx?id=", b.Html)
 
-        b.Submit("btnSaveEventDetail")
+        ' another user saves a newer event before this one is saved
+        Dim other = NewEditor()
+        other.Submit("btnSaveEventDetail", Changes(Basics(other, "Other Camp " & Run) & Range("Start", "July", "1", "2030") & Range("End", "July", "2", "2030")))
+
+        b.Submit("btnSaveEventDetail", Changes("txtContactName=Cat|txtContactPhoneNo=556"))
         Assert.Equal("Event.aspx", b.Path)
         Assert.Single(Regex.Matches(b.Html, ">Summer Camp " & Run & "<"))
         Assert.Contains("Thursday, August 01, 2030-Monday, August 05, 2030", b.Row("Summer Camp " & Run))
         Open(b, "Summer Camp " & Run)
         Assert.Null(b.Text("lblComgSoonStatus"))      ' the first day is still to come
         Assert.Equal("3", b.Text("lblMaxDateRange"))
+        Assert.Equal({"Bo", "Cat"}, Values(b, "txtCntName"))
     End Sub
 
     <Fact>

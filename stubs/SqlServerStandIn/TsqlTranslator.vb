@@ -47,6 +47,8 @@ Public Class TsqlTranslator
         sql = TranslateTypes(sql)
         sql = Regex.Replace(sql, "\bGETDATE\s*\(\s*\)", "LOCALTIMESTAMP", Options)
         sql = Regex.Replace(sql, "\bISNULL\s*\(", "COALESCE(", Options)
+        ' The identity last given out in this session, as SCOPE_IDENTITY right after an INSERT.
+        sql = Regex.Replace(sql, "\bSCOPE_IDENTITY\s*\(\s*\)", "lastval()", Options)
         sql = RewriteCalls(sql, "DATENAME", Function(a) "to_char(" & a(1) & ", '" & DateParts(a(0).Trim()) & "')")
         sql = RewriteCalls(sql, "CONVERT", Function(a) If(a.Count > 2,
             "CAST(to_char(" & a(1) & ", '" & DateStyles(a(2).Trim()) & "') AS " & a(0) & ")",
