@@ -122,9 +122,9 @@ Partial Public Class CategoryPage
     Protected Sub grdCategory_RowCommand(ByVal sender As Object, ByVal e As System.Web.UI.WebControls.GridViewCommandEventArgs) Handles grdCategory.RowCommand
         lblMessage.Text = ""
         If e.CommandName = "AddNew" Then
-            Dim public_CatTitle As TextBox
-            public_CatTitle = DirectCast(grdCategory.FooterRow.FindControl("txtCatTitle"), TextBox)
-            If public_CatTitle.Text = "" Then
+            Dim txtCatTitle As TextBox
+            txtCatTitle = DirectCast(grdCategory.FooterRow.FindControl("txtCatTitle"), TextBox)
+            If txtCatTitle.Text = "" Then
                 lblMessage.Text = "* Category title can not be blank!"
                 Exit Sub
             End If
@@ -150,7 +150,7 @@ Partial Public Class CategoryPage
             Conn.Open()
             Dim ins As New SqlCommand("INSERT INTO event_category(display_order,category_text,status) VALUES (@DisplayOrder, @CategoryText,'True')", Conn)
             ins.Parameters.AddWithValue("@DisplayOrder", Disp_Order + 1)
-            ins.Parameters.AddWithValue("@CategoryText", public_CatTitle.Text.Trim())
+            ins.Parameters.AddWithValue("@CategoryText", txtCatTitle.Text.Trim())
             Try
                 ins.ExecuteNonQuery()
             Catch ex As Exception
@@ -170,12 +170,12 @@ Partial Public Class CategoryPage
         ' The grid's Update command is handled as a position change through
         ' SP_UPDATE_DISPLAYORDER, and no row fields are edited.
         Dim CatID As Integer = grdCategory.DataKeys(e.RowIndex).Values(0).ToString().Trim()
-        Dim del As New SqlCommand("SP_UPDATE_DISPLAYORDER", Conn)
-        del.CommandType = CommandType.StoredProcedure
-        del.Parameters.AddWithValue("@CatID", CatID)
+        Dim upd As New SqlCommand("SP_UPDATE_DISPLAYORDER", Conn)
+        upd.CommandType = CommandType.StoredProcedure
+        upd.Parameters.AddWithValue("@CatID", CatID)
         Conn.Open()
         Try
-            del.ExecuteNonQuery()
+            upd.ExecuteNonQuery()
         Catch ex As Exception
             lblMessage.Text = "There is some problem in connecting the database. Please try again later. "
             Exit Sub

@@ -111,21 +111,21 @@ Partial Public Class ClosingDaysPage
     End Sub
 
     'Gets the weekly closing data of a day and displays it with its exception date ranges
-    Protected Sub GetWeekDaysData(ByVal holdiayNo)
+    Protected Sub GetWeekDaysData(ByVal holidayNo)
         lblMessage.Text = ""
         Dim da As SqlDataAdapter
         Dim ds As New DataSet
         Dim str As String
         ' 0 selects the lowest Holiday_Day_No stored, i.e. the earliest weekday that has a weekly
         ' closing. The parameter is added on both paths, but only the second query uses it.
-        If holdiayNo = 0 Then
+        If holidayNo = 0 Then
             str = "SELECT Holiday_ID,Message,Holiday_Day_No FROM WeekDayHolidays WHERE Holiday_Day_No=(SELECT MIN(Holiday_Day_No) FROM WeekDayHolidays)"
         Else
             'Get the record of the selected day
             str = "SELECT Holiday_ID,Message,Holiday_Day_No FROM WeekDayHolidays WHERE Holiday_Day_No=@holdiayNo "
         End If
         da = New SqlDataAdapter(str, Conn)
-        da.SelectCommand.Parameters.AddWithValue("@holdiayNo", holdiayNo)
+        da.SelectCommand.Parameters.AddWithValue("@holdiayNo", holidayNo)
         Try
             da.Fill(ds)
         Catch ex As Exception
@@ -381,7 +381,7 @@ Partial Public Class ClosingDaysPage
                     ' whether or not it was changed.
                     For Each gvr In grdClosingDays.Rows
                         ' The label holds the rangeid, and VB converts its text to Integer.
-                        Dim drndateRangeId As Integer = CType(gvr.FindControl("lblDateRangeId"), Label).Text.ToString
+                        Dim dateRangeId As Integer = CType(gvr.FindControl("lblDateRangeId"), Label).Text.ToString
                         grdStartMonth = CType(gvr.FindControl("cboStartMonth"), DropDownList)
                         grdStartDay = CType(gvr.FindControl("cboStartDay"), DropDownList)
                         grdStartYear = CType(gvr.FindControl("cboStartYear"), DropDownList)
@@ -409,7 +409,7 @@ Partial Public Class ClosingDaysPage
                             cmd.Parameters.Clear()
                             cmd.Parameters.AddWithValue("@grdStartDate", grdStartDate)
                             cmd.Parameters.AddWithValue("@grdEndDate", grdEndDate)
-                            cmd.Parameters.AddWithValue("@drndateRangeId", drndateRangeId)
+                            cmd.Parameters.AddWithValue("@drndateRangeId", dateRangeId)
                             cmd.ExecuteNonQuery()
 
                         Catch ex As Exception
@@ -495,8 +495,8 @@ Partial Public Class ClosingDaysPage
     ''' grdClosingDays.Rows, so the grid must already be bound for the same day, which
     ''' GetWeekDaysData does before calling it.
     ''' </summary>
-    Private Sub Display_validation(ByVal holdiayNo)
-        Select Case holdiayNo
+    Private Sub Display_validation(ByVal holidayNo)
+        Select Case holidayNo
             'Display Open and close radio buttons accordingly when the user selects the day
             Case 1
                 rbtOpen.Text = "Open Every Sunday"
@@ -524,7 +524,7 @@ Partial Public Class ClosingDaysPage
         ' Find_Rows_WeekDayHolidays returns the first column of the day's row, not a count, and
         ' any value above 0 is read as "this day is closed". No row, or a query error, gives 0
         ' here, so the day shows as open.
-        Dim holidayRows As Integer = Find_Rows_WeekDayHolidays(holdiayNo)
+        Dim holidayRows As Integer = Find_Rows_WeekDayHolidays(holidayNo)
         'If there are Holidays set then set the radiobutton as close
         If holidayRows > 0 Then
             rbtClosed.Checked = True
@@ -566,14 +566,14 @@ Partial Public Class ClosingDaysPage
     ''' Returns the first column of the first WeekDayHolidays row for the day number, or 0 when
     ''' there is none. After a query error it returns Nothing.
     ''' </summary>
-    Private Function Find_Rows_WeekDayHolidays(ByVal holdiayNo) As Object
+    Private Function Find_Rows_WeekDayHolidays(ByVal holidayNo) As Object
         Dim cmd As New SqlCommand
         Dim holidayId As Integer
         'Open the connection
         Conn.Open()
         cmd.Connection = Conn
         cmd.CommandText = "SELECT * FROM WeekDayHolidays WHERE Holiday_Day_No=@holdiayNo "
-        cmd.Parameters.AddWithValue("@holdiayNo", holdiayNo)
+        cmd.Parameters.AddWithValue("@holdiayNo", holidayNo)
         Try
             holidayId = cmd.ExecuteScalar
         Catch ex As Exception
@@ -647,8 +647,8 @@ Partial Public Class ClosingDaysPage
         ' deleted.
         For Each gvr As GridViewRow In grdClosingDays.Rows
             'Get the identity of the date in the first row
-            Dim drndateRangeId As Integer = CType(gvr.FindControl("lblDateRangeId"), Label).Text.ToString
-            If drndateRangeId = e.CommandArgument Then 'click the delete btn on a particular row
+            Dim dateRangeId As Integer = CType(gvr.FindControl("lblDateRangeId"), Label).Text.ToString
+            If dateRangeId = e.CommandArgument Then 'click the delete btn on a particular row
                 Dim grdStartMonth As DropDownList = CType(gvr.FindControl("cboStartMonth"), DropDownList)
                 Dim grdStartDay As DropDownList = CType(gvr.FindControl("cboStartDay"), DropDownList)
                 Dim grdStartYear As DropDownList = CType(gvr.FindControl("cboStartYear"), DropDownList)
@@ -671,7 +671,7 @@ Partial Public Class ClosingDaysPage
                 Try
                     CmdToDeleteEx.CommandText = "DELETE FROM holiday_exception WHERE rangeid= @drndateRangeId "
                     CmdToDeleteEx.Parameters.Clear()
-                    CmdToDeleteEx.Parameters.AddWithValue("@drndateRangeId", drndateRangeId)
+                    CmdToDeleteEx.Parameters.AddWithValue("@drndateRangeId", dateRangeId)
                     CmdToDeleteEx.ExecuteNonQuery()
                 Catch ex As Exception
                     lblMessage.Text = ex.Message
@@ -741,14 +741,14 @@ Partial Public Class ClosingDaysPage
                 Exit Sub
             End Try
             'Making up the command
-            Dim CmdAddSingleDay As New SqlCommand
+            Dim CmdUpdateSingleDay As New SqlCommand
             Conn.Open()
-            CmdAddSingleDay.Connection = Conn
-            CmdAddSingleDay.CommandText = "UPDATE SingleDayClosing SET ClosedDate =@selectedDate WHERE ClosedDayID=@dtrangeid "
-            CmdAddSingleDay.Parameters.AddWithValue("@selectedDate", selectedDate)
-            CmdAddSingleDay.Parameters.AddWithValue("@dtrangeid", dtrangeid)
+            CmdUpdateSingleDay.Connection = Conn
+            CmdUpdateSingleDay.CommandText = "UPDATE SingleDayClosing SET ClosedDate =@selectedDate WHERE ClosedDayID=@dtrangeid "
+            CmdUpdateSingleDay.Parameters.AddWithValue("@selectedDate", selectedDate)
+            CmdUpdateSingleDay.Parameters.AddWithValue("@dtrangeid", dtrangeid)
             Try 'Due to  any Other Error
-                CmdAddSingleDay.ExecuteNonQuery()
+                CmdUpdateSingleDay.ExecuteNonQuery()
             Catch ex As Exception
                 'If any error occurs display error message
                 lblMessage.Text = "* Please enter a valid date!"
@@ -803,7 +803,7 @@ Partial Public Class ClosingDaysPage
 
     Protected Sub btnGrdDeleteDtRange_Command1(ByVal sender As Object, ByVal e As System.Web.UI.WebControls.CommandEventArgs)
         'Get the grids first row
-        Dim CmdToDeleteEx As New SqlCommand
+        Dim CmdToDeleteSingleDay As New SqlCommand
         ' Same pattern as btnGrdDeleteDtRange_Command, for the single-day grid. The row's date
         ' must convert before its SingleDayClosing row is deleted.
         For Each gv As GridViewRow In grdAnotherDateRange.Rows
@@ -826,13 +826,13 @@ Partial Public Class ClosingDaysPage
                 End Try
 
                 'Delete the single closed date
-                CmdToDeleteEx.Connection = Conn
+                CmdToDeleteSingleDay.Connection = Conn
                 Conn.Open()
                 Try
-                    CmdToDeleteEx.CommandText = "DELETE FROM SingleDayClosing WHERE ClosedDayID= @dtrangeid "
-                    CmdToDeleteEx.Parameters.Clear()
-                    CmdToDeleteEx.Parameters.AddWithValue("@dtrangeid", dtrangeid)
-                    CmdToDeleteEx.ExecuteNonQuery()
+                    CmdToDeleteSingleDay.CommandText = "DELETE FROM SingleDayClosing WHERE ClosedDayID= @dtrangeid "
+                    CmdToDeleteSingleDay.Parameters.Clear()
+                    CmdToDeleteSingleDay.Parameters.AddWithValue("@dtrangeid", dtrangeid)
+                    CmdToDeleteSingleDay.ExecuteNonQuery()
                 Catch ex As Exception
                     lblMessage.Text = ex.Message
                     Exit Sub
@@ -951,15 +951,15 @@ Partial Public Class ClosingDaysPage
                     Exit Sub
                 End Try
                 'Update the single date
-                Dim CmdAddSingleDay As New SqlCommand
+                Dim CmdUpdateSingleDay As New SqlCommand
                 Conn.Open()
-                CmdAddSingleDay.Connection = Conn
-                CmdAddSingleDay.CommandText = "UPDATE SingleDayClosing SET ClosedDate =@selectedDate,Message=@message WHERE ClosedDayID=@id "
-                CmdAddSingleDay.Parameters.AddWithValue("@selectedDate", selectedDate)
-                CmdAddSingleDay.Parameters.AddWithValue("@message", txtSingleDayClosedMsg.Text.Trim)
-                CmdAddSingleDay.Parameters.AddWithValue("@id", id)
+                CmdUpdateSingleDay.Connection = Conn
+                CmdUpdateSingleDay.CommandText = "UPDATE SingleDayClosing SET ClosedDate =@selectedDate,Message=@message WHERE ClosedDayID=@id "
+                CmdUpdateSingleDay.Parameters.AddWithValue("@selectedDate", selectedDate)
+                CmdUpdateSingleDay.Parameters.AddWithValue("@message", txtSingleDayClosedMsg.Text.Trim)
+                CmdUpdateSingleDay.Parameters.AddWithValue("@id", id)
                 Try 'Due to  any Other Error
-                    CmdAddSingleDay.ExecuteNonQuery()
+                    CmdUpdateSingleDay.ExecuteNonQuery()
                 Catch ex As Exception
                     'If any error occurs display error message
                     lblMessage.Text = "* Please enter a valid date!"

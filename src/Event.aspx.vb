@@ -99,14 +99,14 @@ Public Class _Event
     Protected Sub btnModalDelete_Click(ByVal sender As Object, ByVal e As System.Web.UI.ImageClickEventArgs) Handles btnModalDelete.Click
 
         lblMessage.Text = ""
-        Dim ConsultationId As Integer
+        Dim eventId As Integer
         ' An empty or non-numeric value throws on this conversion, which sits outside the Try
         ' below.
-        ConsultationId = hdnEventId.Value.Trim
+        eventId = hdnEventId.Value.Trim
 
         ' The row is kept and only flagged, so the event stops appearing in the list.
         Dim cmd As New SqlCommand("UPDATE event_master SET del_status='False' WHERE event_id = @event_id ", Conn)
-        cmd.Parameters.AddWithValue("@event_id", ConsultationId)
+        cmd.Parameters.AddWithValue("@event_id", eventId)
         Conn.Open()
         Try
             cmd.ExecuteNonQuery()

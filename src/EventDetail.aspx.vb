@@ -109,7 +109,7 @@ Public Class EventEditorPage
                 ' Called after Bind_For_Edit because the contact grid is loaded by
                 ' hdnUpdateEventId, which that method sets.
                 Bind_Contact_Data()
-                Bind_AddAother_DateRange_to_Grid()
+                Bind_AddAnother_DateRange_to_Grid()
                 Bind_url_Data()
 
                 Check_Coming_Soon()
@@ -787,20 +787,20 @@ Public Class EventEditorPage
 
     End Function
 
-    Protected Function Validate_Url(ByVal url, ByVal urlLink) As Boolean
+    Protected Function Validate_Url(ByVal urlTitle, ByVal urlLink) As Boolean
         ' The label is cleared first, so each outcome below sets a fresh message.
         lblMessage.Text = ""
 
         ' A title needs a link and a link needs a title. Both empty is accepted, and nothing is
         ' written.
-        If url <> "" And urlLink = "" Then
+        If urlTitle <> "" And urlLink = "" Then
             If lblMessage.Text <> "" Then
                 lblMessage.Text = lblMessage.Text + "<BR>" & "Please enter an url link!"
             Else
                 lblMessage.Text = "Please enter an url link!"
                 Return False
             End If
-        ElseIf url = "" And urlLink <> "" Then
+        ElseIf urlTitle = "" And urlLink <> "" Then
             If lblMessage.Text <> "" Then
                 lblMessage.Text = lblMessage.Text + "<BR>" & "Please enter a url title!"
             Else
@@ -812,9 +812,9 @@ Public Class EventEditorPage
             ' The pattern is not anchored, so the link passes as long as an http or https address
             ' appears somewhere in it. Case is ignored.
             Dim StrPattern As String = "(http|https)://([\w-]+\.)+[\w-]+(/[\w- ./?%&=]*)?"
-            Dim x As Match = Regex.Match(urlLink, (StrPattern), RegexOptions.IgnoreCase)
+            Dim urlMatch As Match = Regex.Match(urlLink, StrPattern, RegexOptions.IgnoreCase)
 
-            If Not x.Success Then
+            If Not urlMatch.Success Then
                 If lblMessage.Text <> "" Then
                     lblMessage.Text = lblMessage.Text + "<BR>" & "* You must provide a valid web address!"
                 Else
@@ -859,9 +859,9 @@ Public Class EventEditorPage
         ElseIf email <> "" Then
             ' Not anchored: the value passes if any part of it looks like an email address.
             Dim StrPattern As String = "\w+([-+.']\w+)*@\w+([-.]\w+)*\.\w+([-.]\w+)*"
-            Dim x As Match = Regex.Match(email, StrPattern, RegexOptions.IgnoreCase)
+            Dim emailMatch As Match = Regex.Match(email, StrPattern, RegexOptions.IgnoreCase)
 
-            If Not x.Success Then
+            If Not emailMatch.Success Then
                 If lblMessage.Text <> "" Then
                     lblMessage.Text = lblMessage.Text + "<BR>" & "* You must provide a valid email address!"
                 Else
@@ -917,7 +917,7 @@ Public Class EventEditorPage
         Return True
     End Function
 
-    Protected Sub Bind_AddAother_DateRange_to_Grid()
+    Protected Sub Bind_AddAnother_DateRange_to_Grid()
         ' Nothing is loaded until an event id is known, either from editing or from an earlier
         ' add-another click.
         If hdnUpdateEventId.Value <> "" Or hdnSubSaveId.Value <> "" Then
@@ -977,7 +977,7 @@ Public Class EventEditorPage
                 End If
             End If
 
-            Bind_AddAother_DateRange_to_Grid()
+            Bind_AddAnother_DateRange_to_Grid()
 
             ' The entry lists are reset only when nothing was reported, so a rejected range stays
             ' on screen for correcting.
@@ -1273,7 +1273,7 @@ Public Class EventEditorPage
     ''' Returns an insert command on Conn without a transaction, or Nothing with a message when no
     ''' file is posted. Callers check HasFile before calling.
     ''' </summary>
-    Public Function SponsorLogo(ByVal maxId As Integer) As SqlCommand
+    Public Function SponsorLogo(ByVal eventId As Integer) As SqlCommand
         lblMessage.Text = ""
 
         Dim FileByteArray As Byte() = Nothing
@@ -1284,11 +1284,11 @@ Public Class EventEditorPage
             ' one slot per byte. The whole file is held in memory and stored as one value.
             FileByteArray = New Byte(NewFile.ContentLength - 1) {}
             NewFile.InputStream.Read(FileByteArray, 0, NewFile.ContentLength)
-            Dim strQuery As String = "INSERT INTO event_sponsors_logo(event_id,sponsor_graphics) VALUES(" & maxId & ", @eimg)"
+            Dim strQuery As String = "INSERT INTO event_sponsors_logo(event_id,sponsor_graphics) VALUES(" & eventId & ", @eimg)"
 
-            Dim cmd7 As New SqlCommand(strQuery, Conn)
-            cmd7.Parameters.AddWithValue("@eimg", FileByteArray)
-            Return cmd7
+            Dim cmd As New SqlCommand(strQuery, Conn)
+            cmd.Parameters.AddWithValue("@eimg", FileByteArray)
+            Return cmd
         Else
             lblMessage.Text = "* Please Browse a File!"
             fuSponsorsLogo.Focus()
@@ -1331,13 +1331,13 @@ Public Class EventEditorPage
     Protected Sub DeleteImg(ByVal sender As Object, ByVal e As System.Web.UI.WebControls.CommandEventArgs)
         Dim imageId As Integer = CType(e.CommandArgument, Integer)
 
-        Dim cmdInsert As New SqlCommand()
+        Dim cmdDelete As New SqlCommand()
         Conn.Open()
-        cmdInsert.Connection = Conn
+        cmdDelete.Connection = Conn
 
         Try
-            cmdInsert.CommandText = "DELETE FROM event_sponsors_logo " & "WHERE sponsors_id= " & imageId & " "
-            cmdInsert.ExecuteNonQuery()
+            cmdDelete.CommandText = "DELETE FROM event_sponsors_logo " & "WHERE sponsors_id= " & imageId & " "
+            cmdDelete.ExecuteNonQuery()
         Catch ex As Exception
             lblMessage.Text = ex.Message
             Exit Sub
@@ -1401,7 +1401,7 @@ Public Class EventEditorPage
     ''' This works like SponsorLogo but writes to event_logo. The caller must attach any
     ''' transaction.
     ''' </summary>
-    Public Function EventLogo(ByVal maxId As Integer) As SqlCommand
+    Public Function EventLogo(ByVal eventId As Integer) As SqlCommand
         lblMessage.Text = ""
         Dim FileByteArray As Byte() = Nothing
         Dim cont As FileUpload = Me.fuEventsLogo
@@ -1409,11 +1409,11 @@ Public Class EventEditorPage
             Dim NewFile As HttpPostedFile = Me.fuEventsLogo.PostedFile
             FileByteArray = New Byte(NewFile.ContentLength - 1) {}
             NewFile.InputStream.Read(FileByteArray, 0, NewFile.ContentLength)
-            Dim strQuery As String = "INSERT INTO event_logo(event_id,event_graphics) VALUES(" & maxId & ", @eimg)"
+            Dim strQuery As String = "INSERT INTO event_logo(event_id,event_graphics) VALUES(" & eventId & ", @eimg)"
 
-            Dim cmd7 As New SqlCommand(strQuery, Conn)
-            cmd7.Parameters.AddWithValue("@eimg", FileByteArray)
-            Return cmd7
+            Dim cmd As New SqlCommand(strQuery, Conn)
+            cmd.Parameters.AddWithValue("@eimg", FileByteArray)
+            Return cmd
         Else
             lblMessage.Text = "* Please Browse a File!"
             fuEventsLogo.Focus()
@@ -1453,13 +1453,13 @@ Public Class EventEditorPage
     ''' </summary>
     Protected Sub lbtnEvDelImg_Command(ByVal sender As Object, ByVal e As System.Web.UI.WebControls.CommandEventArgs)
         Dim imageId As Integer = CType(e.CommandArgument, Integer)
-        Dim cmdInsert As New SqlCommand()
+        Dim cmdDelete As New SqlCommand()
         Conn.Open()
-        cmdInsert.Connection = Conn
+        cmdDelete.Connection = Conn
 
         Try
-            cmdInsert.CommandText = "DELETE FROM event_logo " & "WHERE event_logo_id= " & imageId & " "
-            cmdInsert.ExecuteNonQuery()
+            cmdDelete.CommandText = "DELETE FROM event_logo " & "WHERE event_logo_id= " & imageId & " "
+            cmdDelete.ExecuteNonQuery()
         Catch ex As Exception
             lblMessage.Text = ex.Message
             Exit Sub

@@ -23,7 +23,7 @@ Partial Public Class Sample
                 btnSaveEventDetail.Text = "Update >"
                 Bind_For_Edit()
                 Bind_Contact_Data()
-                Bind_AddAother_DateRange_to_Grid()
+                Bind_AddAnother_DateRange_to_Grid()
             End If
         Finally
             Conn.Close()
@@ -133,8 +133,8 @@ Partial Public Class Sample
 
     Protected Sub btnSaveEventDetail_Click(ByVal sender As Object, ByVal e As EventArgs) Handles btnSaveEventDetail.Click
         '=== fOR insert General event info
-        Dim [EnD] As DateTime
-        Dim StD As DateTime
+        Dim EndDate As DateTime
+        Dim StartDate As DateTime
         lblMessage.Text = ""
 
         Dim is_coming_soon As Boolean
@@ -203,14 +203,14 @@ Partial Public Class Sample
                 If cboStartMonth.SelectedValue <> "Month" Or cboStartDay.SelectedValue <> "Day" Or cboStartYear.SelectedValue <> "Year" Or cboEndMonth.SelectedValue <> "Month" Or cboEndDay.SelectedValue <> "Day" Or cboEndYear.SelectedValue <> "Year" Then
                     'start date
                     Try
-                        StD = "" & cboStartMonth.SelectedValue & "-" & cboStartDay.SelectedValue & "-" & cboStartYear.SelectedValue & ""
-                        [EnD] = "" & cboEndMonth.SelectedValue & "-" & cboEndDay.SelectedValue & "-" & cboEndYear.SelectedValue & ""
+                        StartDate = "" & cboStartMonth.SelectedValue & "-" & cboStartDay.SelectedValue & "-" & cboStartYear.SelectedValue & ""
+                        EndDate = "" & cboEndMonth.SelectedValue & "-" & cboEndDay.SelectedValue & "-" & cboEndYear.SelectedValue & ""
                     Catch ex As Exception
                         lblMessage.Text = "* Not a Valid Date!"
                         Exit Sub
                     End Try
                 End If
-                Dim newStatus As Integer
+                Dim eid As Integer
                 Dim cmdComm As New SqlCommand
                 Conn.Open()
                 cmdComm.Connection = Conn
@@ -248,11 +248,11 @@ Partial Public Class Sample
                     cmdComm.Parameters.AddWithValue("@on_fridays", is_fridays)
                     cmdComm.Parameters.AddWithValue("@on_saturdays", is_saturdays)
                     cmdComm.Parameters.AddWithValue("@timing", txtTimeofDay.Text.Trim())
-                    newStatus = cmdComm.ExecuteScalar()
+                    eid = cmdComm.ExecuteScalar()
                     cmdComm.Parameters.Clear()
 
                     If hdnSubSave.Value = "Y" Then
-                        hdnSubSaveId.Value = newStatus
+                        hdnSubSaveId.Value = eid
                     End If
                     Dim buttonId As String = CType(sender, Button).ID
 
@@ -262,9 +262,9 @@ Partial Public Class Sample
 
                             cmdComm.CommandText = "insert into event_daterange(event_id, start_date, end_date) VALUES (@event_id, @start_date, @end_date) "
                             cmdComm.Parameters.Clear()
-                            cmdComm.Parameters.AddWithValue("@event_id", newStatus)
-                            cmdComm.Parameters.AddWithValue("@start_date", StD)
-                            cmdComm.Parameters.AddWithValue("@end_date", [EnD])
+                            cmdComm.Parameters.AddWithValue("@event_id", eid)
+                            cmdComm.Parameters.AddWithValue("@start_date", StartDate)
+                            cmdComm.Parameters.AddWithValue("@end_date", EndDate)
                             cmdComm.ExecuteNonQuery()
                         End If
                     End If
@@ -274,7 +274,7 @@ Partial Public Class Sample
                             'insert Contact
                             cmdComm.CommandText = "insert into event_contacts(event_id, contact_name, contact_emailid,contact_phoneno) VALUES (@event_id, @contact_name, @contact_emailid, @contact_phoneno) "
                             cmdComm.Parameters.Clear()
-                            cmdComm.Parameters.AddWithValue("@event_id", newStatus)
+                            cmdComm.Parameters.AddWithValue("@event_id", eid)
                             cmdComm.Parameters.AddWithValue("@contact_name", txtContactName.Text.Trim())
                             cmdComm.Parameters.AddWithValue("@contact_emailid", txtContactEmail.Text.Trim())
                             cmdComm.Parameters.AddWithValue("@contact_phoneno", txtContactPhoneNo.Text.Trim())
@@ -284,7 +284,7 @@ Partial Public Class Sample
 
                     If buttonId = "btnSaveEventDetail" Or buttonId = "btnAnotherSpLogo" Then
                         If fuSponsorsLogo.HasFile Then
-                            cmdComm = SponsorLogo(newStatus)
+                            cmdComm = SponsorLogo(eid)
                             cmdComm.Transaction = trans
                             cmdComm.ExecuteNonQuery()
                         End If
@@ -292,7 +292,7 @@ Partial Public Class Sample
 
                     If buttonId = "btnSaveEventDetail" Or buttonId = "btnAnotherEventLogo" Then
                         If fuEventsLogo.HasFile Then
-                            cmdComm = EventLogo(newStatus)
+                            cmdComm = EventLogo(eid)
                             cmdComm.Transaction = trans
                             cmdComm.ExecuteNonQuery()
                         End If
@@ -510,7 +510,7 @@ Partial Public Class Sample
         End If
     End Function
 
-    Protected Sub Bind_AddAother_DateRange_to_Grid()
+    Protected Sub Bind_AddAnother_DateRange_to_Grid()
         If hdnUpdateEventId.Value <> "" Or hdnSubSaveId.Value <> "" Then
             Dim dsData As New DataSet
             Dim str As String = "SELECT date_range_id,DATENAME(month,start_date)as Start_Month,DATENAME(day,start_date)as Start_Day,DATENAME(year,start_date)as Start_Year, DATENAME(month,end_date)as End_Month,DATENAME(day,end_date)as End_Day,DATENAME(year,end_date)as End_Year FROM event_daterange WHERE event_id=@event_id ORDER BY date_range_id DESC"
@@ -555,7 +555,7 @@ Partial Public Class Sample
             End If
         End If
 
-        Bind_AddAother_DateRange_to_Grid()
+        Bind_AddAnother_DateRange_to_Grid()
         cboStartMonth.SelectedValue = "Month"
         cboStartDay.SelectedValue = "Day"
         cboStartYear.SelectedValue = "Year"
@@ -569,10 +569,10 @@ Partial Public Class Sample
         '===================================================================================================
         ' Save Another Date in event_ End time in event
         '=====================================================================================================
-        Dim StD, [EnD] As DateTime
+        Dim StartDate, EndDate As DateTime
         Try
-            StD = "" & cboStartMonth.SelectedValue & "-" & cboStartDay.SelectedValue & "-" & cboStartYear.SelectedValue & ""
-            [EnD] = "" & cboEndMonth.SelectedValue & "-" & cboEndDay.SelectedValue & "-" & cboEndYear.SelectedValue & ""
+            StartDate = "" & cboStartMonth.SelectedValue & "-" & cboStartDay.SelectedValue & "-" & cboStartYear.SelectedValue & ""
+            EndDate = "" & cboEndMonth.SelectedValue & "-" & cboEndDay.SelectedValue & "-" & cboEndYear.SelectedValue & ""
         Catch ex As Exception
             lblMessage.Text = "* Not a Valid Date!"
             Exit Sub
@@ -582,8 +582,8 @@ Partial Public Class Sample
 
             Dim cmd As New SqlCommand(Sql, Conn)
             cmd.Parameters.AddWithValue("@event_id", eventId)
-            cmd.Parameters.AddWithValue("@start_date", StD)
-            cmd.Parameters.AddWithValue("@end_date", [EnD])
+            cmd.Parameters.AddWithValue("@start_date", StartDate)
+            cmd.Parameters.AddWithValue("@end_date", EndDate)
             Conn.Open()
             Try
                 cmd.ExecuteNonQuery()
@@ -720,7 +720,7 @@ Partial Public Class Sample
         End Try
     End Sub
 
-    Public Function SponsorLogo(ByVal maxId As Integer) As SqlCommand
+    Public Function SponsorLogo(ByVal eventId As Integer) As SqlCommand
         'upload Image here
         Dim sSql As String
         lblMessage.Text = ""
@@ -734,10 +734,10 @@ Partial Public Class Sample
             End If
         End With
         If Not inputImg Is Nothing Then
-            sSql = "INSERT INTO event_sponsors_logo(event_id,sponsor_graphics) VALUES(" & maxId & ", @eimg)"
-            Dim cmdIt As New SqlCommand(sSql, Conn)
-            cmdIt.Parameters.AddWithValue("@eimg", inputImg)
-            Return cmdIt
+            sSql = "INSERT INTO event_sponsors_logo(event_id,sponsor_graphics) VALUES(" & eventId & ", @eimg)"
+            Dim cmd As New SqlCommand(sSql, Conn)
+            cmd.Parameters.AddWithValue("@eimg", inputImg)
+            Return cmd
         Else
             lblMessage.Text = "* Please Browse a File!"
             Return Nothing
@@ -828,7 +828,7 @@ Partial Public Class Sample
         End Try
     End Sub
 
-    Public Function EventLogo(ByVal maxId As Integer) As SqlCommand
+    Public Function EventLogo(ByVal eventId As Integer) As SqlCommand
         'upload Image here
 
         Dim sSql As String
@@ -843,10 +843,10 @@ Partial Public Class Sample
             End If
         End With
         If Not inputImg Is Nothing Then
-            sSql = "INSERT INTO event_logo(event_id,event_graphics) VALUES(" & maxId & ", @eimg)"
-            Dim cmdIt As New SqlCommand(sSql, Conn)
-            cmdIt.Parameters.AddWithValue("@eimg", inputImg)
-            Return cmdIt
+            sSql = "INSERT INTO event_logo(event_id,event_graphics) VALUES(" & eventId & ", @eimg)"
+            Dim cmd As New SqlCommand(sSql, Conn)
+            cmd.Parameters.AddWithValue("@eimg", inputImg)
+            Return cmd
         Else
             lblMessage.Text = "* Please Browse a File!"
             Return Nothing

@@ -79,19 +79,19 @@ Partial Class Users
             gdv_user.Rows(e.RowIndex).Cells(2).Controls(1).Focus()
         Else
 
-            Dim Insert_Query As New SqlCommand("UPDATE user_master SET UserID = @UserID,UPassword = @UPassword , UserFirstName = @UserFirstName ,UserLastName = @UserLastName,UserEmailid = @UserEmailid ,user_type = @user_type  WHERE id = @id", Connection)
-            Insert_Query.Parameters.AddWithValue("@UserID", userid)
-            Insert_Query.Parameters.AddWithValue("@UPassword", password)
-            Insert_Query.Parameters.AddWithValue("@UserFirstName", fname)
-            Insert_Query.Parameters.AddWithValue("@UserLastName", lname)
-            Insert_Query.Parameters.AddWithValue("@UserEmailid", email)
-            Insert_Query.Parameters.AddWithValue("@user_type", user_type)
-            Insert_Query.Parameters.AddWithValue("@id", id)
+            Dim Update_Query As New SqlCommand("UPDATE user_master SET UserID = @UserID,UPassword = @UPassword , UserFirstName = @UserFirstName ,UserLastName = @UserLastName,UserEmailid = @UserEmailid ,user_type = @user_type  WHERE id = @id", Connection)
+            Update_Query.Parameters.AddWithValue("@UserID", userid)
+            Update_Query.Parameters.AddWithValue("@UPassword", password)
+            Update_Query.Parameters.AddWithValue("@UserFirstName", fname)
+            Update_Query.Parameters.AddWithValue("@UserLastName", lname)
+            Update_Query.Parameters.AddWithValue("@UserEmailid", email)
+            Update_Query.Parameters.AddWithValue("@user_type", user_type)
+            Update_Query.Parameters.AddWithValue("@id", id)
 
             Connection.ConnectionString = ConfigurationManager.ConnectionStrings("CalendarConnStr").ConnectionString
             Connection.Open()
             Try
-                Insert_Query.ExecuteNonQuery()
+                Update_Query.ExecuteNonQuery()
             Catch ex As Exception
 
                 lbl_alert_message.Text = "There is some problem in connecting the database. Please try again later. "
@@ -112,12 +112,12 @@ Partial Class Users
             gdv_user.EditIndex = -1
             Dim id As String = DirectCast(gdv_user.Rows(e.RowIndex).Cells(0).Controls(1), Label).Text
 
-            Dim Insert_Query As New SqlCommand("delete from user_master  WHERE id = @id", Connection)
-            Insert_Query.Parameters.AddWithValue("@id", id)
+            Dim Delete_Query As New SqlCommand("delete from user_master  WHERE id = @id", Connection)
+            Delete_Query.Parameters.AddWithValue("@id", id)
             Connection.ConnectionString = ConfigurationManager.ConnectionStrings("CalendarConnStr").ConnectionString
             Connection.Open()
             Try
-                Insert_Query.ExecuteNonQuery()
+                Delete_Query.ExecuteNonQuery()
             Catch ex As Exception
 
                 lbl_alert_message.Text = "There is some problem in connecting the database. Please try again later. "

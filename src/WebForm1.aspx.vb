@@ -549,7 +549,7 @@ Partial Public Class WebForm1
 
 
 
-    Function SponsorLogo(ByVal maxId As Integer) As SqlCommand
+    Function SponsorLogo(ByVal eventId As Integer) As SqlCommand
 
         Dim cmd As SqlCommand
         Dim File As FileUpload
@@ -562,7 +562,7 @@ Partial Public Class WebForm1
 
         End If
         Dim strSql As String
-        strSql = "INSERT INTO event_sponsors_logo(event_id,sponsor_graphics) VALUES(" & maxId & ", @eimg)"
+        strSql = "INSERT INTO event_sponsors_logo(event_id,sponsor_graphics) VALUES(" & eventId & ", @eimg)"
         cmd = New SqlCommand(strSql, Conn)
 
         cmd.Parameters.AddWithValue("@eimg", bytImg)
