@@ -288,7 +288,7 @@ Partial Public Class ClosingDaysPage
             Dim HolidayId As Integer = 0
             Dim cNew As Boolean = True
             If ds.Tables(0).Rows.Count > 0 Then
-                For HolidayId = 0 To CInt(ds.Tables(0).Rows.Count - 1)
+                For HolidayId = 0 To ds.Tables(0).Rows.Count - 1
                     ' Item(0) is Holiday_Day_No. A match means the day already has a
                     ' WeekDayHolidays row, so that row is updated instead of a new one inserted.
                     If dayno = ds.Tables(0).Rows(HolidayId).Item(0) Then

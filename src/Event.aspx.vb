@@ -54,7 +54,6 @@ Public Class _Event
     Protected Sub Bind_EventsList_data()
         lblMessage.Text = ""
         Dim ds As New DataSet()
-        Dim dt As New DataTable()
 
         ' For each event, keep only its date range with the latest end_date, and the lowest
         ' date_range_id if several share that end date. Events with no date range drop out through
@@ -67,7 +66,6 @@ Public Class _Event
         da = New SqlDataAdapter(sql, Conn)
         Try
             da.Fill(ds)
-            dt = ds.Tables(0)
         Catch ex As Exception
             lblMessage.Text = "There is some problem in connecting the database. Please try again later. "
             Exit Sub

@@ -1277,8 +1277,7 @@ Public Class EventEditorPage
         lblMessage.Text = ""
 
         Dim FileByteArray As Byte() = Nothing
-        Dim cont As FileUpload = Me.fuSponsorsLogo
-        If cont.HasFile AndAlso cont.PostedFile IsNot Nothing Then
+        If fuSponsorsLogo.HasFile AndAlso fuSponsorsLogo.PostedFile IsNot Nothing Then
             Dim NewFile As HttpPostedFile = Me.fuSponsorsLogo.PostedFile
             ' VB array bounds are inclusive, so an upload of 20480 bytes gives indexes 0 to 20479,
             ' one slot per byte. The whole file is held in memory and stored as one value.
@@ -1404,8 +1403,7 @@ Public Class EventEditorPage
     Public Function EventLogo(ByVal eventId As Integer) As SqlCommand
         lblMessage.Text = ""
         Dim FileByteArray As Byte() = Nothing
-        Dim cont As FileUpload = Me.fuEventsLogo
-        If cont.HasFile AndAlso cont.PostedFile IsNot Nothing Then
+        If fuEventsLogo.HasFile AndAlso fuEventsLogo.PostedFile IsNot Nothing Then
             Dim NewFile As HttpPostedFile = Me.fuEventsLogo.PostedFile
             FileByteArray = New Byte(NewFile.ContentLength - 1) {}
             NewFile.InputStream.Read(FileByteArray, 0, NewFile.ContentLength)

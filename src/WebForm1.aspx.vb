@@ -229,7 +229,7 @@ Partial Public Class WebForm1
             If chkActive.Checked = True Then
                 active = True
             Else
-                active = 0
+                active = False
             End If
             If chkComingSoon.Checked = True Then
                 isComingSoon = True
@@ -419,7 +419,7 @@ Partial Public Class WebForm1
             If chkActive.Checked = True Then
                 active = True
             Else
-                active = 0
+                active = False
             End If
             If chkComingSoon.Checked = True Then
                 isComingSoon = True
@@ -552,10 +552,8 @@ Partial Public Class WebForm1
     Function SponsorLogo(ByVal eventId As Integer) As SqlCommand
 
         Dim cmd As SqlCommand
-        Dim File As FileUpload
         Dim bytImg() As Byte = Nothing
-        File = fuSponsorsLogo
-        If File.HasFile AndAlso Not (File.PostedFile Is Nothing) Then
+        If fuSponsorsLogo.HasFile AndAlso Not (fuSponsorsLogo.PostedFile Is Nothing) Then
             Dim postedFile As HttpPostedFile = fuSponsorsLogo.PostedFile
             bytImg = New Byte(postedFile.ContentLength - 1) {}
             postedFile.InputStream.Read(bytImg, 0, postedFile.ContentLength)
@@ -567,7 +565,7 @@ Partial Public Class WebForm1
 
         cmd.Parameters.AddWithValue("@eimg", bytImg)
 
-        Return (cmd)
+        Return cmd
     End Function
 
     Public Sub Bind_Contact_Data()

@@ -11,7 +11,7 @@ Public Class showEventLogo
 
         cnn.ConnectionString = ConfigurationManager.ConnectionStrings("CalendarConnStr").ConnectionString
         cnn.Open()
-        Dim rdr As SqlDataReader
+        Dim rdr As SqlDataReader = Nothing
         Try
             Dim selcmd As String = "Select event_graphics from event_logo where event_logo_id=@ImageId"
             Dim cmd As New SqlCommand(selcmd, cnn)

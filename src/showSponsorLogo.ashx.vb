@@ -11,7 +11,7 @@ Public Class showSponsorLogo
 
         cnn.ConnectionString = ConfigurationManager.ConnectionStrings("CalendarConnStr").ConnectionString
         cnn.Open()
-        Dim rdr As SqlDataReader
+        Dim rdr As SqlDataReader = Nothing
         Try
             Dim selcmd As String = "Select sponsor_graphics from event_sponsors_logo where sponsors_id=@ImageId"
             Dim cmd As New SqlCommand(selcmd, cnn)
